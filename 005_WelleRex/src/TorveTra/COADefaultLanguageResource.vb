@@ -1,0 +1,36 @@
+Namespace TorveTra
+''' <summary>
+''' Pairs a resource id with its default text. SetResource replaces both values, so one instance can
+''' be reused.
+''' </summary>
+Public Class COADefaultLanguageResource
+    Private _ResourceId As String
+    Private _DefaultLanguageString As String
+
+    Public Sub New(ByVal RsId As String, ByVal LanguageString As String)
+        _ResourceId = RsId
+        _DefaultLanguageString = LanguageString
+    End Sub
+
+    Public Sub SetResource(ByVal RsId As String, ByVal LanguageString As String)
+        _ResourceId = RsId
+        _DefaultLanguageString = LanguageString
+    End Sub
+
+
+    Public ReadOnly Property ResourceId() As String
+        Get
+            Return _ResourceId
+        End Get
+
+    End Property
+
+
+    Public ReadOnly Property DefaultLanguageString() As String
+        Get
+            Return _DefaultLanguageString
+        End Get
+
+    End Property
+End Class
+End Namespace
