@@ -212,12 +212,12 @@ namespace DRARODOR.WebCommunication.Communicator
                                 callResultData.ReasonPhrase = response.ReasonPhrase;
                                 callResultData.StatusCode = response.StatusCode;
 
-                                callResultData.CallResult = ApiRestCallCallResult.FehlerfreierAufruf;
+                                callResultData.CallResult = ApiRestCallCallResult.CallDone;
                             }
                             else
                             {
                                 this.WriteLogError("ApiRestCaller.DoApiRestCall Get ausgeführt, kein Ergebnis erhalten.");
-                                callResultData.CallResult = ApiRestCallCallResult.FehlerKeinResultat;
+                                callResultData.CallResult = ApiRestCallCallResult.ErrorNoResult;
                             }
                         }
                         catch (InvalidOperationException ioEx)
@@ -227,7 +227,7 @@ namespace DRARODOR.WebCommunication.Communicator
                                 this.WriteLogError("ApiRestCaller.DoApiRestCall Get Fehler Invalid Operation: {0}", ex.Message);
                             }
 
-                            callResultData.CallResult = ApiRestCallCallResult.FehlerInvalidOperation;
+                            callResultData.CallResult = ApiRestCallCallResult.ErrorInvalidOperation;
                         }
                         catch (HttpRequestException httpEx)
                         {
@@ -236,7 +236,7 @@ namespace DRARODOR.WebCommunication.Communicator
                                 this.WriteLogError("ApiRestCaller.DoApiRestCall Get Fehler Http Request: {0}", ex.Message);
                             }
 
-                            callResultData.CallResult = ApiRestCallCallResult.FehlerHttpRequest;
+                            callResultData.CallResult = ApiRestCallCallResult.ErrorHttpRequest;
                         }
                         catch (Exception ex)
                         {
@@ -245,7 +245,7 @@ namespace DRARODOR.WebCommunication.Communicator
                                 this.WriteLogError("ApiRestCaller.DoApiRestCall Get Fehler: {0}", exInt.Message);
                             }
 
-                            callResultData.CallResult = ApiRestCallCallResult.FehlerSonstige;
+                            callResultData.CallResult = ApiRestCallCallResult.Error;
                         }
 
                         break;
@@ -276,12 +276,12 @@ namespace DRARODOR.WebCommunication.Communicator
                                 callResultData.ReasonPhrase = response.ReasonPhrase;
                                 callResultData.StatusCode = response.StatusCode;
 
-                                callResultData.CallResult = ApiRestCallCallResult.FehlerfreierAufruf;
+                                callResultData.CallResult = ApiRestCallCallResult.CallDone;
                             }
                             else
                             {
                                 this.WriteLogError("ApiRestCaller.DoApiRestCall Post ausgeführt, kein Ergebnis erhalten.");
-                                callResultData.CallResult = ApiRestCallCallResult.FehlerKeinResultat;
+                                callResultData.CallResult = ApiRestCallCallResult.ErrorNoResult;
                             }
                         }
                         catch (InvalidOperationException ioEx)
@@ -291,7 +291,7 @@ namespace DRARODOR.WebCommunication.Communicator
                                 this.WriteLogError("ApiRestCaller.DoApiRestCall Fehler Invalid Operation: {0}", ex.Message);
                             }
 
-                            callResultData.CallResult = ApiRestCallCallResult.FehlerInvalidOperation;
+                            callResultData.CallResult = ApiRestCallCallResult.ErrorInvalidOperation;
                         }
                         catch (HttpRequestException httpEx)
                         {
@@ -300,7 +300,7 @@ namespace DRARODOR.WebCommunication.Communicator
                                 this.WriteLogError("ApiRestCaller.DoApiRestCall Fehler Http Request: {0}", ex.Message);
                             }
 
-                            callResultData.CallResult = ApiRestCallCallResult.FehlerHttpRequest;
+                            callResultData.CallResult = ApiRestCallCallResult.ErrorHttpRequest;
                         }
                         catch (Exception ex)
                         {
@@ -309,7 +309,7 @@ namespace DRARODOR.WebCommunication.Communicator
                                 this.WriteLogError("ApiRestCaller.DoApiRestCall Fehler: {0}", exInt.Message);
                             }
 
-                            callResultData.CallResult = ApiRestCallCallResult.FehlerSonstige;
+                            callResultData.CallResult = ApiRestCallCallResult.Error;
                         }
                         break;
 
@@ -317,7 +317,7 @@ namespace DRARODOR.WebCommunication.Communicator
 
                         this.WriteLogError("ApiRestCaller.DoApiRestCall Fehler: Falsche Http-Methode: {0}", callData.HttpMethod.ToString());
                         callResultData.TransferDate = DateTime.Now;
-                        callResultData.CallResult = ApiRestCallCallResult.FehlerFalscheHttpMethode;
+                        callResultData.CallResult = ApiRestCallCallResult.ErrorWrongCallMethod;
                         break;
                 }
             }
@@ -325,7 +325,7 @@ namespace DRARODOR.WebCommunication.Communicator
             {
                 this.WriteLogError("ApiRestCaller.DoApiRestCall Fehler: Keine Daten für den Aufruf vorhanden.");
                 callResultData.TransferDate = DateTime.Now;
-                callResultData.CallResult = ApiRestCallCallResult.FehlerKeineDaten;
+                callResultData.CallResult = ApiRestCallCallResult.ErrorNoData;
             }
 
             return callResultData;

@@ -232,7 +232,7 @@ namespace DRARODOR.GarnoDor.WebApi
             req.AddParameter("grant_type", "password", ParameterType.GetOrPost);
             req.AddParameter("username", user, ParameterType.GetOrPost);
             req.AddParameter("password", password, ParameterType.GetOrPost);
-            req.Timeout = 8 * 1000; // 8 Secs.
+            req.Timeout = TimeSpan.FromSeconds(8); // 8 Secs.
 
             return client.ExecuteAsync<TokenResponseModel>(req, tkn);
         }
