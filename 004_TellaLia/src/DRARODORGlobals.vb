@@ -277,7 +277,7 @@ Public Class DRARODORGlobals
 
             ' XML-Dokument erzeugen
             fWriter.WriteStartDocument()
-            fWriter.WriteStartElement("WelleRex")
+            fWriter.WriteStartElement("TellaLia")
             fWriter.WriteAttributeString("version", COA_ConfigVersion)
 
             ' Konfigurationsdaten schreiben
@@ -467,7 +467,7 @@ Public Class DRARODORGlobals
     End Sub
 
     Public Sub StartDRARODORMessenger(ByVal CallCommand As String, ByVal CallOption As String, Optional ByVal Wait As Boolean = False)
-        Shell(m_DrarodorLocalPath & "\DRARODORMessageVonEmail.exe " & CallCommand & " " & CallOption, AppWinStyle.NormalFocus, Wait)
+        Shell("""" & m_DrarodorLocalPath & "\DRARODORMessageVonEmail.exe"" " & CallCommand & " " & CallOption, AppWinStyle.NormalFocus, Wait)
     End Sub
 
     ' Test ob versionsbedingt Funktion verfügbar
@@ -585,7 +585,7 @@ Public Class DRARODORGlobals
         fLanguageResource = New COADefaultLanguageResource(COA_Rs_RibBoilerPlateTextInsert, "Textbaustein einfügen")
         _DefaultLanguageResources.Add(fLanguageResource)
 
-        fLanguageResource = New COADefaultLanguageResource(COA_Rs_RibBoilerPlateTextInsertToolTip, "Textbaustein auswählen und in E-Mail einfügen")
+        fLanguageResource = New COADefaultLanguageResource(COA_Rs_RibBoilerPlateTextInsertToolTip, "Textbaustein auswählen und in Dokument einfügen")
         _DefaultLanguageResources.Add(fLanguageResource)
 
         fLanguageResource = New COADefaultLanguageResource(COA_Rs_RibCustomerAddressInsert, "Kunden- Adresse")
@@ -636,6 +636,8 @@ Public Class DRARODORGlobals
         fLanguageResource = New COADefaultLanguageResource(COA_Rs_FrmInfoVersion, "Version")
         _DefaultLanguageResources.Add(fLanguageResource)
         fLanguageResource = New COADefaultLanguageResource(COA_Rs_FrmInfoDate, "Datum")
+        _DefaultLanguageResources.Add(fLanguageResource)
+        fLanguageResource = New COADefaultLanguageResource(COA_Rs_FrmInfoInstance, "Instanz")
         _DefaultLanguageResources.Add(fLanguageResource)
         fLanguageResource = New COADefaultLanguageResource(COA_Rs_FrmInfoAppPath, "Anwendungs-Pfad")
         _DefaultLanguageResources.Add(fLanguageResource)

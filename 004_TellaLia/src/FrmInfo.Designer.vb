@@ -87,7 +87,7 @@ Partial Class FrmInfo
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "FrmInfo"
-        Me.Text = "WelleRex"
+        Me.Text = "TellaLia"
         CType(Me.DgInfo, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 

@@ -124,7 +124,7 @@ Public Class FrmProgress
     ''' </summary>
     Public Sub ReInit(ByVal subAction As String, ByVal valueMax As Integer, ByVal countValue As Integer, ByVal countMask As String, ByVal speedMask As String, ByVal showType As ProgressBarShowTypes)
         ' Set the texts:
-        m_lblSubHeader.Text = m_subAction
+        m_lblSubHeader.Text = subAction
         m_lblCount.Text = ""
         m_lblSpeed.Text = ""
 

@@ -36,7 +36,8 @@ Public Class RibbonMain
     Private Sub RibbonMain_Load(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonUIEventArgs) Handles MyBase.Load
         StartProtocol.Add(New ProtocolData("RibbonMain.RibbonMain_Load Start"))
 
-        ' Until initialization finishes, the boilerplate group is hidden and the timer polls.
+        ' Until initialization finishes, the tab and the boilerplate group are hidden and the timer polls.
+        TabDRARODOR.Visible = DRARODOR.AddInAllowed
         If DRARODOR.IsInitalized Then
             SetCaptions()
             EnableGroups(DRARODOR.InstallationComplete)
@@ -531,7 +532,7 @@ Public Class RibbonMain
         Finally
             ' This runs on success and on failure, so the inserted content is removed from the
             ' document again and only the building block keeps it.
-            Globals.ThisAddIn.Application.Selection.Text = ""
+            If System.IO.File.Exists(tb.DocFilePath) Then Globals.ThisAddIn.Application.Selection.Text = ""
 
         End Try
 

@@ -48,7 +48,7 @@ Public Class DRARODORUcComboBox
         Me.Padding = New System.Windows.Forms.Padding(0)
         Me.Margin = New System.Windows.Forms.Padding(0)
 
-        m_tlpMain = New DRARODORTableLayoutPanelSub(3, 2)
+        m_tlpMain = New DRARODORTableLayoutPanelSub(2, 3)
         m_tlpMain.Left = 0
         m_tlpMain.Top = 0
         ' The size is copied once from the client area at construction.

@@ -46,7 +46,7 @@ Public Class DRARODORUcTextBox
         Margin = New Padding(0)
 
         ' Main
-        m_tlpMain = New DRARODORTableLayoutPanelSub(3, 2)
+        m_tlpMain = New DRARODORTableLayoutPanelSub(2, 3)
         m_tlpMain.Left = 0
         m_tlpMain.Top = 0
         m_tlpMain.Width = Me.ClientRectangle.Width

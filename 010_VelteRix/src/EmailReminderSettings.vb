@@ -77,11 +77,7 @@ Public Class EmailReminderSettings
         End Set
     End Property
 
-    ''' <summary>
-    ''' No initializer, and neither constructor sets it, so it stays Nothing unless the XML or a
-    ''' caller supplies a list. Callers must check for Nothing.
-    ''' </summary>
-    Private m_additionalFiles As List(Of EmailReminderFileData)
+    Private m_additionalFiles As List(Of EmailReminderFileData) = New List(Of EmailReminderFileData)
     <System.Xml.Serialization.XmlArray("AdditionalFiles")> _
     <System.Xml.Serialization.XmlArrayItem("AdditionalFileData")> _
     Public Property AdditionalFiles() As List(Of EmailReminderFileData)

@@ -888,7 +888,7 @@ Public Class EmailReminderSettingsHandling
                                             ' Example: second Tuesday is the first Tuesday on or
                                             ' after the 8th, always between the 8th and 14th.
                                             nextReminderDate = nextReminderDate.AddDays(7 * (ers.ReminderRepeatSettings.RepeatSettingsMonthly.WeekOfTheMonth - 1))
-                                            Do While nextReminderDate.DayOfWeek <> ers.ReminderRepeatSettings.RepeatSettingsMonthly.DayOfTheWeek
+                                            Do While Weekday(nextReminderDate, FirstDayOfWeek.Monday) <> ers.ReminderRepeatSettings.RepeatSettingsMonthly.DayOfTheWeek
                                                 nextReminderDate = nextReminderDate.AddDays(1)
                                             Loop
                                         Else
@@ -899,7 +899,7 @@ Public Class EmailReminderSettingsHandling
                                             nextReminderDate = nextReminderDate.AddMonths(1)
                                             Do
                                                 nextReminderDate = nextReminderDate.AddDays(-1)
-                                            Loop While nextReminderDate.DayOfWeek <> ers.ReminderRepeatSettings.RepeatSettingsMonthly.DayOfTheWeek
+                                            Loop While Weekday(nextReminderDate, FirstDayOfWeek.Monday) <> ers.ReminderRepeatSettings.RepeatSettingsMonthly.DayOfTheWeek
                                         End If
                                 End Select
                             Loop While nextReminderDate <= Date.Now
@@ -934,14 +934,14 @@ Public Class EmailReminderSettingsHandling
                                     Case EmailReminderMonthDayType.DayOfWeek
                                         If ers.ReminderRepeatSettings.RepeatSettingsYearly.WeekOfTheMonth <= 4 Then
                                             nextReminderDate = nextReminderDate.AddDays(7 * (ers.ReminderRepeatSettings.RepeatSettingsYearly.WeekOfTheMonth - 1))
-                                            Do While nextReminderDate.DayOfWeek <> ers.ReminderRepeatSettings.RepeatSettingsYearly.DayOfTheWeek
+                                            Do While Weekday(nextReminderDate, FirstDayOfWeek.Monday) <> ers.ReminderRepeatSettings.RepeatSettingsYearly.DayOfTheWeek
                                                 nextReminderDate = nextReminderDate.AddDays(1)
                                             Loop
                                         Else
                                             nextReminderDate = nextReminderDate.AddMonths(1)
                                             Do
                                                 nextReminderDate = nextReminderDate.AddDays(-1)
-                                            Loop While nextReminderDate.DayOfWeek <> ers.ReminderRepeatSettings.RepeatSettingsYearly.DayOfTheWeek
+                                            Loop While Weekday(nextReminderDate, FirstDayOfWeek.Monday) <> ers.ReminderRepeatSettings.RepeatSettingsYearly.DayOfTheWeek
                                         End If
                                 End Select
                             Loop While nextReminderDate <= Date.Now

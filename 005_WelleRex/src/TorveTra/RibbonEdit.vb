@@ -1,6 +1,6 @@
 Imports Microsoft.Office.Tools.Ribbon
 Imports Microsoft.Office.Tools.Outlook
-Imports DRARODORGlobals
+Imports TorveTra.DRARODORGlobals
 Imports DRARODORGlobalsHelper
 Imports System.Windows.Forms
 Imports System.Xml

@@ -370,7 +370,7 @@ Public Class COAEmailDataForArchiving
             aRetVal = Me.ReadDataFromMailItem(aMailItem, SetFolderName, SetSender)
             '################################################
             aMailItem.Close(Microsoft.Office.Interop.Outlook.OlInspectorClose.olDiscard)
-            Runtime.InteropServices.Marshal.ReleaseComObject(aMailItem)
+            If Runtime.InteropServices.Marshal.IsComObject(aMailItem) Then Runtime.InteropServices.Marshal.ReleaseComObject(aMailItem)
             aMailItem = Nothing
         Else
             '##############################################################

@@ -317,13 +317,13 @@ Public Class COAEmailAddressHelper
             ' Each Recipient is released inside the loop, so on messages with many recipients the
             ' COM references do not accumulate until garbage collection.
             If Not IsNothing(rep) Then
-              System.Runtime.InteropServices.Marshal.ReleaseComObject(rep)
+              If System.Runtime.InteropServices.Marshal.IsComObject(rep) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(rep)
             End If
 
           Next
 
           If Not reps Is Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(reps)
+            If System.Runtime.InteropServices.Marshal.IsComObject(reps) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(reps)
           End If
         End If
 

@@ -101,13 +101,13 @@ Public Class COAEmailData
     ''' </summary>
     Public Sub FreeItems()
         If m_EmailItem IsNot Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_EmailItem)
+            If System.Runtime.InteropServices.Marshal.IsComObject(m_EmailItem) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_EmailItem)
         End If
         If m_CurrentItem IsNot Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_CurrentItem)
+            If System.Runtime.InteropServices.Marshal.IsComObject(m_CurrentItem) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_CurrentItem)
         End If
         If m_OutlookInspector IsNot Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_OutlookInspector)
+            If System.Runtime.InteropServices.Marshal.IsComObject(m_OutlookInspector) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_OutlookInspector)
         End If
     End Sub
 

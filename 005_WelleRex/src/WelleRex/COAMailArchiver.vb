@@ -246,7 +246,7 @@ Namespace WelleRex
                         File.WriteAllText(FilePathBody, edfa.EmailBody)
                         DRARODORGlob.WriteLog("COAMailArchiver.WriteDataOfOneEmailToXml E-Mail-Body gespeichert: " & FilePathBody, 2105)
                         mi.Close(OlInspectorClose.olDiscard)
-                        Runtime.InteropServices.Marshal.ReleaseComObject(mi)
+                        If Runtime.InteropServices.Marshal.IsComObject(mi) Then Runtime.InteropServices.Marshal.ReleaseComObject(mi)
                     Else
                         edfa.MailItem.SaveAs(FilePathOneMail, OlSaveAsType.olMSG)
                         DRARODORGlob.WriteLog("COAMailArchiver.WriteDataOfOneEmailToXml E-Mail gespeichert: " & FilePathOneMail, 2104)
@@ -266,7 +266,7 @@ Namespace WelleRex
                             ' the _less_att files.
                             copy = CType(miLless.Copy(), MailItem)
                             miLless.Close(OlInspectorClose.olDiscard)
-                            Runtime.InteropServices.Marshal.ReleaseComObject(miLless)
+                            If Runtime.InteropServices.Marshal.IsComObject(miLless) Then Runtime.InteropServices.Marshal.ReleaseComObject(miLless)
                             outFolder = OutlookApp.GetNamespace("MAPI").GetDefaultFolder(OlDefaultFolders.olFolderDeletedItems)
                             copy.Move(outFolder)
 
@@ -290,7 +290,7 @@ Namespace WelleRex
                             DRARODORGlob.WriteLog("COAMailArchiver.WriteDataOfOneEmailToXml E-Mail gespeichert: " & FilePathHtmlCopyLessAtt, 2104)
 
                             copy.Close(OlInspectorClose.olDiscard)
-                            Runtime.InteropServices.Marshal.ReleaseComObject(copy)
+                            If Runtime.InteropServices.Marshal.IsComObject(copy) Then Runtime.InteropServices.Marshal.ReleaseComObject(copy)
                             copy = Nothing
                         Catch ex As System.Exception
                             Dim im As System.Exception
@@ -652,13 +652,13 @@ Namespace WelleRex
                     ' Closing with discard after Save loses nothing that was saved, and releasing
                     ' the COM reference frees it at once rather than at garbage collection.
                     mi.Close(OlInspectorClose.olDiscard)
-                    Runtime.InteropServices.Marshal.ReleaseComObject(mi)
+                    If Runtime.InteropServices.Marshal.IsComObject(mi) Then Runtime.InteropServices.Marshal.ReleaseComObject(mi)
                     mi = Nothing
                 Catch ex As System.Exception
                     ' mi is still Nothing here when GetItemFromID itself failed.
                     If Not mi Is Nothing Then
                         mi.Close(OlInspectorClose.olDiscard)
-                        Runtime.InteropServices.Marshal.ReleaseComObject(mi)
+                        If Runtime.InteropServices.Marshal.IsComObject(mi) Then Runtime.InteropServices.Marshal.ReleaseComObject(mi)
                     End If
                     mi = Nothing
                     DRARODORGlob.WriteLog("COAMailArchiver.SetCategorie Fehler beim Setzen der Kategorie: " & ex.Message, 2316)
@@ -731,7 +731,7 @@ Namespace WelleRex
                             mi.FlagRequest = "Follow up"
                             mi.Save()
                             mi.Close(OlInspectorClose.olDiscard)
-                            Runtime.InteropServices.Marshal.ReleaseComObject(mi)
+                            If Runtime.InteropServices.Marshal.IsComObject(mi) Then Runtime.InteropServices.Marshal.ReleaseComObject(mi)
                             mi = Nothing
                             success = True
                             DRARODORGlob.WriteLog("COAMailArchiver.SetFlagged: E-Mail gespeichert", 2314)
@@ -739,7 +739,7 @@ Namespace WelleRex
                     Catch ex As System.Exception
                         If Not mi Is Nothing Then
                             mi.Close(OlInspectorClose.olDiscard)
-                            Runtime.InteropServices.Marshal.ReleaseComObject(mi)
+                            If Runtime.InteropServices.Marshal.IsComObject(mi) Then Runtime.InteropServices.Marshal.ReleaseComObject(mi)
                         End If
                         mi = Nothing
                         DRARODORGlob.WriteLog("COAMailArchiver.SetFlagged Fehler beim Setzen der Kategorie: " & ex.Message, 2316)
@@ -812,14 +812,14 @@ Namespace WelleRex
                     mi.FlagRequest = "Follow up"
                     mi.Save()
                     mi.Close(OlInspectorClose.olDiscard)
-                    Runtime.InteropServices.Marshal.ReleaseComObject(mi)
+                    If Runtime.InteropServices.Marshal.IsComObject(mi) Then Runtime.InteropServices.Marshal.ReleaseComObject(mi)
                     mi = Nothing
                     DRARODORGlob.WriteLog("COAMailArchiver.SetEmailFlagged: E-Mail gespeichert", 2314)
                 End If
                 Return True
             Catch ex As System.Exception
                 mi.Close(OlInspectorClose.olDiscard)
-                Runtime.InteropServices.Marshal.ReleaseComObject(mi)
+                If Runtime.InteropServices.Marshal.IsComObject(mi) Then Runtime.InteropServices.Marshal.ReleaseComObject(mi)
                 mi = Nothing
                 Dim im As System.Exception
                 im = ex
@@ -875,7 +875,7 @@ Namespace WelleRex
                 Return True
             Catch ex As System.Exception
                 mi.Close(OlInspectorClose.olDiscard)
-                Runtime.InteropServices.Marshal.ReleaseComObject(mi)
+                If Runtime.InteropServices.Marshal.IsComObject(mi) Then Runtime.InteropServices.Marshal.ReleaseComObject(mi)
                 mi = Nothing
                 Dim im As System.Exception
                 im = ex

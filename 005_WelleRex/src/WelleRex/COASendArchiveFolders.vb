@@ -94,7 +94,7 @@ Public Class COASendArchiveFolders
               ' again by EntryId and releases it before COAMailArchiver works on the same item by
               ' EntryId.
               act_email.Close(Outlook.OlInspectorClose.olDiscard)
-              System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
+              If System.Runtime.InteropServices.Marshal.IsComObject(act_email) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
               act_email = Nothing
               If archiveId Then
                 'Archivieren
@@ -114,7 +114,7 @@ Public Class COASendArchiveFolders
                     End If
                   Next
                   act_email.Close(Outlook.OlInspectorClose.olDiscard)
-                  System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
+                  If System.Runtime.InteropServices.Marshal.IsComObject(act_email) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
                   act_email = Nothing
                   ' Datei schreiben und Verschieben
                   Dim archiver As COAMailArchiver = New COAMailArchiver()
@@ -131,7 +131,7 @@ Public Class COASendArchiveFolders
                   act_email = CType(OutlookApp.GetNamespace("MAPI").GetItemFromID(EntryId), Outlook.MailItem)
                   act_email.Move(m_DefaultFolder)
                   act_email.Close(Outlook.OlInspectorClose.olDiscard)
-                  System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
+                  If System.Runtime.InteropServices.Marshal.IsComObject(act_email) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
                   act_email = Nothing
                   DRARODORGlob.WriteLog(String.Format("COASendArchiveFolders.ArchiveEmails E-Mail verschoben"), 20013)
                   ' Moving the item out of the holding folder shifts the next item into this
@@ -158,7 +158,7 @@ Public Class COASendArchiveFolders
                     act_prop = Nothing
                   Next
                   act_email.Close(Outlook.OlInspectorClose.olDiscard)
-                  System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
+                  If System.Runtime.InteropServices.Marshal.IsComObject(act_email) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
                   act_email = Nothing
                   ' A blank marker value leaves the item in the holding folder without any change,
                   ' and the loop moves on to the next item.
@@ -170,7 +170,7 @@ Public Class COASendArchiveFolders
                     act_email.Move(m_DefaultFolder)
                     DRARODORGlob.WriteLog(String.Format("COASendArchiveFolders.ArchiveEmails E-Mail verschoben"), 20013)
                     act_email.Close(Outlook.OlInspectorClose.olDiscard)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(act_email) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
                     act_email = Nothing
                     index -= 1
                     retVal = True
@@ -195,7 +195,7 @@ Public Class COASendArchiveFolders
                     act_prop = Nothing
                   Next
                   act_email.Close(Outlook.OlInspectorClose.olDiscard)
-                  System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
+                  If System.Runtime.InteropServices.Marshal.IsComObject(act_email) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
                   act_email = Nothing
                   ' As with the ignored marker, a blank flag value leaves the item where it is.
                   If Not String.IsNullOrWhiteSpace(FlaggedId) Then
@@ -206,7 +206,7 @@ Public Class COASendArchiveFolders
                     act_email.Move(m_DefaultFolder)
                     DRARODORGlob.WriteLog(String.Format("COASendArchiveFolders.ArchiveEmails E-Mail verschoben"), 20013)
                     act_email.Close(Outlook.OlInspectorClose.olDiscard)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(act_email) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
                     act_email = Nothing
                     index -= 1
                     retVal = True
@@ -220,7 +220,7 @@ Public Class COASendArchiveFolders
                   act_email.Move(m_DefaultFolder)
                   DRARODORGlob.WriteLog(String.Format("COASendArchiveFolders.ArchiveEmails E-Mail verschoben, die nicht archiviert werden musste"), 20016)
                   act_email.Close(Outlook.OlInspectorClose.olDiscard)
-                  System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
+                  If System.Runtime.InteropServices.Marshal.IsComObject(act_email) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(act_email)
                   act_email = Nothing
                   index -= 1
                 Catch ex As Exception

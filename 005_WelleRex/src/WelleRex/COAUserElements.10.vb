@@ -57,7 +57,7 @@ Partial Public Class COAUserElements
 							m_frmEmailReminderOverview.Dispose()
 						End If
 
-						m_frmEmailReminderOverview = New VelteRix.FrmEmailReminderOverview(VelteRix.FrmEmailReminderOverviewShowType.E_MAIL_REMINDER, result.emailReminders.ToList(), DRARODORGlob.EmailReminderSettings.EmailReminderSettingsHandling, DRARODORGlob.EmailReminderSettings.EmailReminderLanguageHandler, DRARODORGlob.EmailReminderSettings.EmailReminderLogger, DRARODORGlob.GetAccountAddresses(), DRARODORGlob.EmailReminderSettings.EmailReminderLastRecipientAddresses)
+						m_frmEmailReminderOverview = New VelteRix.FrmEmailReminderOverview(VelteRix.FrmEmailReminderOverviewShowType.SelectReminder, result.emailReminders.ToList(), DRARODORGlob.EmailReminderSettings.EmailReminderSettingsHandling, DRARODORGlob.EmailReminderSettings.EmailReminderLanguageHandler, DRARODORGlob.EmailReminderSettings.EmailReminderLogger, DRARODORGlob.GetAccountAddresses(), DRARODORGlob.EmailReminderSettings.EmailReminderLastRecipientAddresses)
 						m_frmEmailReminderOverview.ShowDialog()
 
 						DRARODORGlob.WriteLog("COAUserElements.AddToEmailReminder Auswahlmaske geschlossen")

@@ -38,7 +38,7 @@ Partial Public Class COAUserElements
                 isVisible = True
             End If
             If item IsNot Nothing Then
-                Marshal.ReleaseComObject(item)
+                If Marshal.IsComObject(item) Then Marshal.ReleaseComObject(item)
             End If
         End If
         Return isVisible

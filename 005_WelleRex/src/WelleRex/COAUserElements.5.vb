@@ -302,12 +302,12 @@ Partial Public Class COAUserElements
                 ' Non-mail items such as appointments end the handler here. A null item does not
                 ' stop it, and the buttons still run.
                 If Not TypeOf objItem Is Outlook.MailItem And Not objItem Is Nothing Then
-                    Runtime.InteropServices.Marshal.ReleaseComObject(objItem)
+                    If Runtime.InteropServices.Marshal.IsComObject(objItem) Then Runtime.InteropServices.Marshal.ReleaseComObject(objItem)
                     Exit Sub
                 End If
 
                 If VB.IsNothing(CType(objItem, Outlook.MailItem)) And Not objItem Is Nothing Then
-                    Runtime.InteropServices.Marshal.ReleaseComObject(objItem)
+                    If Runtime.InteropServices.Marshal.IsComObject(objItem) Then Runtime.InteropServices.Marshal.ReleaseComObject(objItem)
                     Exit Sub
                 End If
 
@@ -353,7 +353,7 @@ Partial Public Class COAUserElements
                 ' The final release covers all button cases. The handlers above must not keep a
                 ' reference to this item.
                 If Not objItem Is Nothing Then
-                    Runtime.InteropServices.Marshal.ReleaseComObject(objItem)
+                    If Runtime.InteropServices.Marshal.IsComObject(objItem) Then Runtime.InteropServices.Marshal.ReleaseComObject(objItem)
                 End If
             End If
         End If

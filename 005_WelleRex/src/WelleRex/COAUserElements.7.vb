@@ -91,7 +91,7 @@ Namespace WelleRex
                   colIndexStr = GetExcelColStr(ColIndex)
                   cellRange = excelWorksheet.Range(colIndexStr & "8")
                   ColHeader = CStr(cellRange.Value2)
-                  Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
+                  If Runtime.InteropServices.Marshal.IsComObject(cellRange) Then Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
                   If Not String.IsNullOrEmpty(ColHeader) Then
                     ' Both sides are upper-cased, so header matching ignores case. Every non-empty
                     ' header, known or not, is kept as a placeholder source.
@@ -111,7 +111,7 @@ Namespace WelleRex
                     RecipientHeaders.Add(CRHData)
                   End If
                 Next
-                Runtime.InteropServices.Marshal.ReleaseComObject(excelColumns)
+                If Runtime.InteropServices.Marshal.IsComObject(excelColumns) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelColumns)
                 ' The row-8 layout counts only if an eMail column was found there. Otherwise row 1
                 ' is tried as the header, with data from row 2.
                 If Not String.IsNullOrEmpty(ColEMail) Then
@@ -130,7 +130,7 @@ Namespace WelleRex
                   colIndexStr = GetExcelColStr(ColIndex)
                   cellRange = excelWorksheet.Range(colIndexStr & "1")
                   ColHeader = CStr(cellRange.Value2)
-                  Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
+                  If Runtime.InteropServices.Marshal.IsComObject(cellRange) Then Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
                   If Not String.IsNullOrEmpty(ColHeader) Then
                     Select Case ColHeader.ToUpper
                       Case "Name1".ToUpper
@@ -148,7 +148,7 @@ Namespace WelleRex
                     RecipientHeaders.Add(CRHData)
                   End If
                 Next
-                Runtime.InteropServices.Marshal.ReleaseComObject(excelColumns)
+                If Runtime.InteropServices.Marshal.IsComObject(excelColumns) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelColumns)
                 If Not String.IsNullOrEmpty(ColEMail) Then
                   RowBegin = 2
                   HeaderFound = True
@@ -194,25 +194,25 @@ Namespace WelleRex
                   If Not String.IsNullOrEmpty(ColName) Then
                     cellRange = excelWorksheet.Range(ColName & iRowIdx.ToString)
                     Name1 = CStr(cellRange.Value2)
-                    Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
+                    If Runtime.InteropServices.Marshal.IsComObject(cellRange) Then Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
                   End If
 
                   If Not String.IsNullOrEmpty(ColSalutation) Then
                     cellRange = excelWorksheet.Range(ColSalutation & iRowIdx.ToString)
                     ColAnredeBrief = CStr(cellRange.Value2)
-                    Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
+                    If Runtime.InteropServices.Marshal.IsComObject(cellRange) Then Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
                   End If
 
                   If Not String.IsNullOrEmpty(ColAddress) Then
                     cellRange = excelWorksheet.Range(ColAddress & iRowIdx.ToString)
                     Adressfeld = CStr(cellRange.Value2)
-                    Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
+                    If Runtime.InteropServices.Marshal.IsComObject(cellRange) Then Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
                   End If
 
                   ' ColEMail is always set once HeaderFound is True, so this read needs no guard.
                   cellRange = excelWorksheet.Range(ColEMail & iRowIdx.ToString)
                   eMail = CStr(cellRange.Value2)
-                  Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
+                  If Runtime.InteropServices.Marshal.IsComObject(cellRange) Then Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
 
                   If IsValidEmail(eMail) Then
                     CustomerData = New Collection
@@ -232,7 +232,7 @@ Namespace WelleRex
                         Subject = CStr(cellRange.Value2)
                       End If
 
-                      Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
+                      If Runtime.InteropServices.Marshal.IsComObject(cellRange) Then Runtime.InteropServices.Marshal.ReleaseComObject(cellRange)
 
                       CustomerData.Add(FoundData)
                     Next
@@ -274,13 +274,13 @@ Namespace WelleRex
               ' are released, in reverse order of acquisition, so the Excel process can end.
               excelSheet.Close(False)
               excelApp.Quit()
-              Runtime.InteropServices.Marshal.ReleaseComObject(excelRows)
-              Runtime.InteropServices.Marshal.ReleaseComObject(excelRange)
-              Runtime.InteropServices.Marshal.ReleaseComObject(excelWorksheet)
-              Runtime.InteropServices.Marshal.ReleaseComObject(excelWorksheets)
-              Runtime.InteropServices.Marshal.ReleaseComObject(excelSheet)
-              Runtime.InteropServices.Marshal.ReleaseComObject(excelBooks)
-              Runtime.InteropServices.Marshal.ReleaseComObject(excelApp)
+              If Runtime.InteropServices.Marshal.IsComObject(excelRows) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelRows)
+              If Runtime.InteropServices.Marshal.IsComObject(excelRange) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelRange)
+              If Runtime.InteropServices.Marshal.IsComObject(excelWorksheet) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelWorksheet)
+              If Runtime.InteropServices.Marshal.IsComObject(excelWorksheets) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelWorksheets)
+              If Runtime.InteropServices.Marshal.IsComObject(excelSheet) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelSheet)
+              If Runtime.InteropServices.Marshal.IsComObject(excelBooks) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelBooks)
+              If Runtime.InteropServices.Marshal.IsComObject(excelApp) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelApp)
 
               HideProgressBar()
 

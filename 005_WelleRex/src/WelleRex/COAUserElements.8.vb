@@ -85,7 +85,7 @@ Partial Public Class COAUserElements
 
             ' Releases the Outlook item reference obtained from the inspector.
             If obj IsNot Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
+                If System.Runtime.InteropServices.Marshal.IsComObject(obj) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
             End If
         End If
     End Sub

@@ -70,7 +70,7 @@ Partial Public Class COAUserElements
             ' Releases the runtime callable wrapper of the inspector item so Outlook is not held
             ' by the reference.
             If (Not (oTmpObject) Is Nothing) Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oTmpObject)
+                If System.Runtime.InteropServices.Marshal.IsComObject(oTmpObject) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(oTmpObject)
             End If
         End If
     End Sub
@@ -111,7 +111,7 @@ Partial Public Class COAUserElements
             End If
 
             If (Not (oTmpObject) Is Nothing) Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oTmpObject)
+                If System.Runtime.InteropServices.Marshal.IsComObject(oTmpObject) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(oTmpObject)
             End If
         End If
     End Sub
@@ -132,7 +132,7 @@ Partial Public Class COAUserElements
             End If
 
             If (Not (oTmpObject) Is Nothing) Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oTmpObject)
+                If System.Runtime.InteropServices.Marshal.IsComObject(oTmpObject) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(oTmpObject)
             End If
         End If
     End Sub
@@ -311,7 +311,7 @@ Partial Public Class COAUserElements
                         m_frmEmailReminderOverview.Dispose()
                     End If
 
-                    m_frmEmailReminderOverview = New FrmEmailReminderOverview(FrmEmailReminderOverviewShowType.Search,
+                    m_frmEmailReminderOverview = New FrmEmailReminderOverview(FrmEmailReminderOverviewShowType.OverviewAndChange,
                                                                               oReadReminderResult.Item3,
                                                                               DRARODORGlob.EmailReminderSettings.EmailReminderSettingsHandling,
                                                                               DRARODORGlob.EmailReminderSettings.EmailReminderLanguageHandler,

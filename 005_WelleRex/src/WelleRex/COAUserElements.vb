@@ -768,7 +768,7 @@ Namespace WelleRex
 
                         ' This releases the reference obtained from CurrentItem, because selItem
                         ' is not used after this point.
-                        If selItem IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(selItem)
+                        If selItem IsNot Nothing Then If System.Runtime.InteropServices.Marshal.IsComObject(selItem) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(selItem)
 
                     End If
 

@@ -463,7 +463,7 @@ Public Class DRARODORGlobals
         m_loggingHandling.WriteSystemLog(LogEntry, EventId)
     End Sub
 
-    Sub WriteLog(ByVal LogEntry As String, ByVal EventId As Integer)
+    Sub WriteLog(ByVal LogEntry As String, Optional ByVal EventId As Integer = 0)
         m_loggingHandling.WriteLog(LogEntry, EventId)
     End Sub
 

@@ -110,10 +110,10 @@ Public Class EmailReminderHandler
                                   mySenderAddresses As List(Of String))
         Try
 
-            ' Only reminders of type NextReminderDate that have a next date are processed. All
+            ' Only reminders of type Reminder that have a next date are processed. All
             ' others are left as they are.
             If reminderDataSet IsNot Nothing AndAlso
-               reminderDataSet.Settings.ReminderType = EmailReminderType.NextReminderDate AndAlso
+               reminderDataSet.Settings.ReminderType = EmailReminderType.Reminder AndAlso
                reminderDataSet.Settings.NextReminderDate IsNot Nothing Then
                 'Erinnerung der nächsten Euinnerung verarbeiten
 
@@ -159,7 +159,7 @@ Public Class EmailReminderHandler
                         ' repeat, or the computed next date is still before the instant held in
                         ' now. Otherwise it is saved for its next run.
                         deleteReminderSettings = reminderDataSet.Settings.ReminderRepeatSettings Is Nothing OrElse
-                                                  reminderDataSet.Settings.ReminderRepeatSettings.RepeatType = EmailReminderRepeatType.RepeatNo OrElse
+                                                  reminderDataSet.Settings.ReminderRepeatSettings.RepeatType = EmailReminderRepeatType.NoRepeat OrElse
                                                   reminderDataSet.Settings.NextReminderDate.ReminderDate < now
                     End If
                 End If
@@ -231,11 +231,11 @@ Public Class EmailReminderHandler
             Return $"{DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.repeat")}: {DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.no")}"
         Else
             Select Case reminderRepeatSettings.RepeatType
-                Case EmailReminderRepeatType.RepeatNo
+                Case EmailReminderRepeatType.NoRepeat
                     Return $"{DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.repeat")}: {DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.no")}"
-                Case EmailReminderRepeatType.RepeatDaily
+                Case EmailReminderRepeatType.Daily
                     Select Case reminderRepeatSettings.RepeatSettingsDaily.DayType
-                        Case EmailReminderRepeatDayType.AllDays
+                        Case EmailReminderRepeatDayType.AllNDays
                             ' A RepeatDays value of 1 reads as daily. Any other value is shown as
                             ' "every N." day.
                             If reminderRepeatSettings.RepeatSettingsDaily.RepeatDays = 1 Then
@@ -243,10 +243,10 @@ Public Class EmailReminderHandler
                             Else
                                 Return $"{DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.repeat")}: {DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.daily.every")} {reminderRepeatSettings.RepeatSettingsDaily.RepeatDays}. {DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.daily.day")}, {reminderDate:HH:mm} {DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.hourTo")} {reminderRepeatSettings.RepeatEndDate:dd.MM.yyyy}"
                             End If
-                        Case EmailReminderRepeatDayType.Workday
+                        Case EmailReminderRepeatDayType.AllWorkDays
                             Return $"{DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.repeat")}: {DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.daily.everyWorkday")}, {reminderDate:HH:mm} {DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.hourTo")} {reminderRepeatSettings.RepeatEndDate:dd.MM.yyyy}"
                     End Select
-                Case EmailReminderRepeatType.RepeatWeekly
+                Case EmailReminderRepeatType.Weekly
                     Dim dayList As String = ""
                     ' Weekdays are listed from Monday to Sunday in that order, each only when its
                     ' flag equals 1.
@@ -276,7 +276,7 @@ Public Class EmailReminderHandler
                     Else
                         Return $"{DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.repeat")}: {DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.weekly.every")} {reminderRepeatSettings.RepeatSettingsWeekly.RepeatWeeks}. {DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.weekly.week")}, {dayList}, {reminderDate:HH:mm} {DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.hourTo")} {reminderRepeatSettings.RepeatEndDate:dd.MM.yyyy}"
                     End If
-                Case EmailReminderRepeatType.RepeatMonthly
+                Case EmailReminderRepeatType.Monthly
                     Dim repeatString As String = DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.monthly.monthly")
                     ' Values of 0 and 1 both read as monthly. Only values above 1 give the "every
                     ' N." text.
@@ -285,7 +285,7 @@ Public Class EmailReminderHandler
                     End If
                     Dim dayOfTheMonthString As String = GetDayOfMonthText(reminderRepeatSettings.RepeatSettingsMonthly)
                     Return $"{DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.repeat")}: {repeatString}, {dayOfTheMonthString}, {reminderDate:HH:mm} {DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.hourTo")} {reminderRepeatSettings.RepeatEndDate:dd.MM.yyyy}"
-                Case EmailReminderRepeatType.RepeatYearly
+                Case EmailReminderRepeatType.Yearly
                     Dim repeatString As String = DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.yearly.yearly")
                     ' Values of 0 and 1 both read as yearly. Only values above 1 give the "every
                     ' N." text.
@@ -407,9 +407,9 @@ Public Class EmailReminderHandler
     ''' <remarks></remarks>
     Private Function GetDayOfMonthText(repeatSettingsMonthly As EmailReminderRepeatSettingsMonthly) As String
         Select Case repeatSettingsMonthly.RepeatDayType
-            Case EmailReminderMonthDayType.DayOfTheMonth
+            Case EmailReminderMonthDayType.DayOfMonth
                 Return $"{DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.dayOn")} {repeatSettingsMonthly.DayOfTheMonth}."
-            Case EmailReminderMonthDayType.DayOfTheWeekOfTheMonth
+            Case EmailReminderMonthDayType.DayOfWeek
                 Dim dayString As String = $"{DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.dayOn")} {repeatSettingsMonthly.WeekOfTheMonth}."
                 ' WeekOfTheMonth 5 stands for the last occurrence in the month. Other values are
                 ' shown as the number followed by a dot.
@@ -431,10 +431,10 @@ Public Class EmailReminderHandler
     ''' <remarks></remarks>
     Private Function GetDayOfYearText(repeatSettingsYearly As EmailReminderRepeatSettingsYearly) As String
         Select Case repeatSettingsYearly.RepeatDayType
-            Case EmailReminderMonthDayType.DayOfTheMonth
+            Case EmailReminderMonthDayType.DayOfMonth
                 ' MonthName takes the month number, with 1 for January.
                 Return $"{DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.dayOn")} {repeatSettingsYearly.DayOfTheMonth}.{MonthName(repeatSettingsYearly.Month, False)}"
-            Case EmailReminderMonthDayType.DayOfTheWeekOfTheMonth
+            Case EmailReminderMonthDayType.DayOfWeek
                 Dim dayString As String = $"{DRARODORGlob.GetResourceString("ui.emailReminder.email.reminderRepeatInfo.dayOn")} {repeatSettingsYearly.WeekOfTheMonth}."
                 ' As in the monthly text, WeekOfTheMonth 5 stands for the last occurrence in the
                 ' month.

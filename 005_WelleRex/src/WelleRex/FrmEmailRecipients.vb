@@ -67,9 +67,9 @@ Public Class FrmEmailRecipients
         CmdOk.Text = DRARODORGlob.GetResourceString("ui.action.ok")
         CmdCancel.Text = DRARODORGlob.GetResourceString("ui.action.cancel")
 
-        TsslPath.Text = DrarodorApp.DrarodorLocalPath
+        TsslPath.Text = DRARODORGlob.DrarodorApp.DrarodorLocalPath
         ' The version text includes the last write time of the add-in DLL under AddInData.AppPath.
-        TsslVersion.Text = DRARODORGlob.GetResourceString("ui.ribbon.group.info.label.version") & ": " & My.Application.Info.Version.ToString & " (" & System.IO.File.GetLastWriteTime(AddInData.AppPath & "\" & My.Application.Info.AssemblyName & ".dll").ToString & ")"
+        TsslVersion.Text = DRARODORGlob.GetResourceString("ui.ribbon.group.info.label.version") & ": " & My.Application.Info.Version.ToString & " (" & System.IO.File.GetLastWriteTime(DRARODORGlob.AddInData.AppPath & "\" & My.Application.Info.AssemblyName & ".dll").ToString & ")"
 
         ' The layout runs before the columns are built, so the Fill column sizes against the final
         ' grid width.

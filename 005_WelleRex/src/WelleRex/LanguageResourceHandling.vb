@@ -29,6 +29,10 @@ Public Class LanguageResourceHandling
     ''' Created on the first translation and reused for all later ones made by this instance.
     ''' </summary>
     Private m_arcDeepl As ApiRestCaller = Nothing
+    ''' <summary>
+    ''' Base address of the translation service, read from WelleRex.xml by ConfigurationHandling.
+    ''' </summary>
+    Public Property TranslationBaseUrl As String = "https://api.deepl.com/"
 
     ''' <summary>
     ''' An exception while filling the defaults is logged with code 44 and not rethrown. The
@@ -355,7 +359,7 @@ Public Class LanguageResourceHandling
             ' The caller is built on the first call only. Its log path is taken from
             ' GetLogFilePath at that moment and is not updated afterwards.
             If Me.m_arcDeepl Is Nothing Then
-                Me.m_arcDeepl = New ApiRestCaller("https://api.deepl.com/", False)
+                Me.m_arcDeepl = New ApiRestCaller(Me.TranslationBaseUrl, False)
                 Me.m_arcDeepl.LogFilePath = DRARODORGlob.GetLogFilePath()
             End If
 

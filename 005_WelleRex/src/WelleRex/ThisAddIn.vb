@@ -526,7 +526,7 @@ Public NotInheritable Class ThisAddIn
         If tmpObject IsNot Nothing Then
             ' Releases the runtime wrapper of CurrentItem. mailitem refers to the same object and
             ' must not be used after this.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(tmpObject)
+            If System.Runtime.InteropServices.Marshal.IsComObject(tmpObject) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(tmpObject)
         End If
         DRARODORGlob.WriteSystemLog("ThisAddIn m_Explorers_NewInspector End", 13)
     End Sub
@@ -649,7 +649,7 @@ Public NotInheritable Class ThisAddIn
                 End If
             End If
             If tmpObject IsNot Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(tmpObject)
+                If System.Runtime.InteropServices.Marshal.IsComObject(tmpObject) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(tmpObject)
             End If
         End If
     End Sub
@@ -752,7 +752,7 @@ Public NotInheritable Class ThisAddIn
             End If
         End If
         If tmpObject IsNot Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(tmpObject)
+            If System.Runtime.InteropServices.Marshal.IsComObject(tmpObject) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(tmpObject)
         End If
     End Sub
 
@@ -797,7 +797,7 @@ Public NotInheritable Class ThisAddIn
                     ' and is removed.
                     If changeEmail.Flagged Then
                         result = COAMailArchiver.SetEmailFlagged(changeEmail.EmailIdOutlook)
-                    ElseIf changeEmail.Category <> COAEmailCategories.ecNone Then
+                    ElseIf changeEmail.Category <> COAArchiveCategory.Unknown Then
                         result = COAMailArchiver.SetEmailCategory(changeEmail.EmailIdOutlook, changeEmail.Category)
                     End If
                     If result Then
