@@ -478,25 +478,25 @@ Public Class CWAAddressData
                             ' The node is an element.
                             Select Case .Name
                                 Case "customer_name1"
-                                    Me.m_Name1 = .ReadString
+                                    Me.m_Name1 = .ReadElementContentAsString
                                 Case "customer_name2"
-                                    Me.m_Name2 = .ReadString
+                                    Me.m_Name2 = .ReadElementContentAsString
                                 Case "post_code2"
-                                    Me.m_Postcode2 = .ReadString
+                                    Me.m_Postcode2 = .ReadElementContentAsString
                                 Case "street"
-                                    Me.m_Street = .ReadString
+                                    Me.m_Street = .ReadElementContentAsString
                                 Case "city_code1"
-                                    Me.m_CityCode1 = .ReadString
+                                    Me.m_CityCode1 = .ReadElementContentAsString
                                 Case "city_code2"
-                                    Me.m_CityCode2 = .ReadString
+                                    Me.m_CityCode2 = .ReadElementContentAsString
                                 Case "telephone"
-                                    Me.m_Telephone = .ReadString
+                                    Me.m_Telephone = .ReadElementContentAsString
                                 Case "fax"
-                                    Me.m_Fax = .ReadString
+                                    Me.m_Fax = .ReadElementContentAsString
                                 Case "email"
-                                    Me.m_Email = .ReadString
+                                    Me.m_Email = .ReadElementContentAsString
                                 Case "web"
-                                    Me.m_Web = .ReadString
+                                    Me.m_Web = .ReadElementContentAsString
                             End Select
                     End Select
                 End While
@@ -523,25 +523,25 @@ Public Class CWAAddressData
                             ' The node is an element.
                             Select Case .Name
                                 Case "supplier_name1"
-                                    Me.m_Name1 = .ReadString
+                                    Me.m_Name1 = .ReadElementContentAsString
                                 Case "supplier_name2"
-                                    Me.m_Name2 = .ReadString
+                                    Me.m_Name2 = .ReadElementContentAsString
                                 Case "post_code2"
-                                    Me.m_Postcode2 = .ReadString
+                                    Me.m_Postcode2 = .ReadElementContentAsString
                                 Case "street"
-                                    Me.m_Street = .ReadString
+                                    Me.m_Street = .ReadElementContentAsString
                                 Case "city_code1"
-                                    Me.m_CityCode1 = .ReadString
+                                    Me.m_CityCode1 = .ReadElementContentAsString
                                 Case "city_code2"
-                                    Me.m_CityCode2 = .ReadString
+                                    Me.m_CityCode2 = .ReadElementContentAsString
                                 Case "telephone"
-                                    Me.m_Telephone = .ReadString
+                                    Me.m_Telephone = .ReadElementContentAsString
                                 Case "fax"
-                                    Me.m_Fax = .ReadString
+                                    Me.m_Fax = .ReadElementContentAsString
                                 Case "email"
-                                    Me.m_Email = .ReadString
+                                    Me.m_Email = .ReadElementContentAsString
                                 Case "web"
-                                    Me.m_Web = .ReadString
+                                    Me.m_Web = .ReadElementContentAsString
                             End Select
                     End Select
                 End While

@@ -170,6 +170,7 @@ Public Class FrmEmailReminderOverview
     Private WithEvents m_lbPreview As DRARODORDevExImageListBox
     Private m_lbPreviewTemplate As ItemTemplateBase
     Private WithEvents m_browserPreview As WebBrowser
+    Private m_textPreview As TextBox
     Private m_tlpProgress As DRARODORTableLayoutPanelSub
     Private m_progressPanelProgress As DRARODORDevProgressPanel
     Private m_tlpResult As DRARODORTableLayoutPanelSub
@@ -446,7 +447,10 @@ Public Class FrmEmailReminderOverview
         m_lbPreview.Templates.Add(m_lbPreviewTemplate)
         '---------------------------------------------------------------------
         m_browserPreview = New WebBrowser
-        m_tlpPreview.Controls.Add(m_browserPreview, 1, 3)
+        ' Mono has no browser engine; there a read-only text box shows the text of the HTML file.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then m_textPreview = New TextBox With {.Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Vertical, .BackColor = Color.White, .Dock = DockStyle.Fill}
+        If m_textPreview IsNot Nothing Then AddHandler m_textPreview.DoubleClick, AddressOf Document_DoubleClick
+        m_tlpPreview.Controls.Add(If(m_textPreview, CType(m_browserPreview, Control)), 1, 3)
         m_browserPreview.Dock = DockStyle.Fill
         m_browserPreview.Margin = New Padding(0)
         m_browserPreview.Padding = New Padding(0)
@@ -715,6 +719,7 @@ Public Class FrmEmailReminderOverview
         m_lastViewHtmlFilePathN = ""
         m_lastPreviewEmailReminderFileDataN = Nothing
         m_browserPreview.DocumentText = ""
+        If m_textPreview IsNot Nothing Then m_textPreview.Text = ""
         m_lbPreview.Items.Clear()
         If Me.m_lbOverview.SelectedItem Is Nothing Then
             Exit Sub
@@ -837,6 +842,7 @@ Public Class FrmEmailReminderOverview
         m_lastViewHtmlFilePathN = ""
         m_lastPreviewEmailReminderFileDataN = Nothing
         m_browserPreview.DocumentText = ""
+        If m_textPreview IsNot Nothing Then m_textPreview.Text = ""
         If Me.m_lbPreview.SelectedItem Is Nothing Then
             Exit Sub
         End If
@@ -1366,11 +1372,21 @@ Public Class FrmEmailReminderOverview
                 ' differ.
                 m_lastViewHtmlFilePathN = viewHtmlFilePath
                 m_browserPreview.Navigate(viewHtmlFilePath)
+                If m_textPreview IsNot Nothing Then m_textPreview.Text = GetPreviewText(viewHtmlFilePath)
             End If
         Catch ex As Exception
 
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Text of the HTML file for the text box preview (Mono): without head, tags and entities.
+    ''' </summary>
+    Private Function GetPreviewText(htmlFilePathSet As String) As String
+        Dim html As String = System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(htmlFilePathSet), "(?is)<(head|style|script)[^>]*>.*?</\1>", "")
+        html = System.Text.RegularExpressions.Regex.Replace(html, "(?i)<br[^>]*>|</p>|</div>|<hr[^>]*>", vbCrLf)
+        Return Net.WebUtility.HtmlDecode(System.Text.RegularExpressions.Regex.Replace(html, "<[^>]+>", ""))
+    End Function
 
     Private Sub OpenReminderFile(item As EmailReminderFileData)
         ' Files open only in OverviewAndChange and only after a reminder has been shown in the

@@ -112,7 +112,7 @@ Public Class FrmEmailReminderSettings
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
-        Me.ClientSize = New Size(640, 560)
+        Me.ClientSize = New Size(640, 510)
         m_fontSettings = New Font(Me.Font.FontFamily, 10.0!, FontStyle.Regular)
 
         ' 4 Spalten: Überschrift, drei Felder; eine Zeile je Angabe.
@@ -201,14 +201,17 @@ Public Class FrmEmailReminderSettings
         m_seDayOfTheMonth = New DRARODORDevExSpinEdit(reminderDate.Day)
         m_seDayOfTheMonth.Properties.MinValue = 1
         m_seDayOfTheMonth.Properties.MaxValue = 31
-        AddField(m_seDayOfTheMonth, row, 2, 1)
         Dim weeks As New List(Of Object)
         For week As Integer = 1 To 4
             weeks.Add(New ValueItem($"{week}.", week))
         Next
         weeks.Add(New ValueItem(m_languageHelper.GetResource(EmailReminderLanguageResource.FrmEmailReminderSettings_WeekOfTheMonthLast), 5))
         m_cbWeekOfTheMonth = New DRARODORDevExComboBoxList(weeks, m_fontSettings)
-        AddField(m_cbWeekOfTheMonth, row, 2, 1)
+        ' Tag im Monat und n-te Woche teilen sich eine Zelle; sichtbar ist je nach Tagesart eins.
+        Dim panelDay As New Panel
+        panelDay.Controls.Add(m_seDayOfTheMonth)
+        panelDay.Controls.Add(m_cbWeekOfTheMonth)
+        AddField(panelDay, row, 2, 1)
         Dim weekdays As New List(Of Object)
         For weekday As Integer = 1 To 7
             weekdays.Add(New ValueItem(WeekdayName(weekday, False, FirstDayOfWeek.Monday), weekday))
@@ -245,6 +248,8 @@ Public Class FrmEmailReminderSettings
         AddField(m_buttonOk, row, 2, 1)
         m_buttonCancel = New DRARODORDevExButton(m_languageHelper.GetResource(EmailReminderLanguageResource.CmdCancel), m_fontSettings)
         AddField(m_buttonCancel, row, 3, 1)
+        Me.AcceptButton = m_buttonOk
+        Me.CancelButton = m_buttonCancel
 
         ShowRepeatSettings(settingsSet.ReminderRepeatSettings, reminderDate)
     End Sub

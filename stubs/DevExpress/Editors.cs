@@ -34,10 +34,13 @@ namespace DevExpress.XtraEditors
     }
   }
 
-  /// <summary>Makes SelectedValueChanged follow every selection change on either runtime.</summary>
+  /// <summary>
+  /// Makes SelectedValueChanged follow each selection change exactly once on either runtime: the
+  /// runtime's own raises are dropped and one is raised after SelectedIndexChanged.
+  /// </summary>
   internal sealed class SelectedValueRelay
   {
-    internal bool Raised;
+    internal bool Raising;
   }
 
   public class XtraForm : Form
@@ -148,18 +151,14 @@ namespace DevExpress.XtraEditors
 
     protected override void OnSelectedValueChanged(EventArgs e)
     {
-      m_relay.Raised = true;
-      base.OnSelectedValueChanged(e);
+      if (m_relay.Raising) base.OnSelectedValueChanged(e);
     }
 
     protected override void OnSelectedIndexChanged(EventArgs e)
     {
-      m_relay.Raised = false;
       base.OnSelectedIndexChanged(e);
-      if (!m_relay.Raised)
-      {
-        OnSelectedValueChanged(EventArgs.Empty);
-      }
+      m_relay.Raising = true;
+      try { base.OnSelectedValueChanged(EventArgs.Empty); } finally { m_relay.Raising = false; }
     }
   }
 
@@ -357,9 +356,10 @@ namespace DevExpress.XtraEditors
       set { m_allowHtmlString = value; Text = m_text; }
     }
 
+    /// <summary>The shown text; with AllowHtmlString it is given without tags.</summary>
     public override string Text
     {
-      get => m_text;
+      get => base.Text;
       set
       {
         m_text = value ?? "";

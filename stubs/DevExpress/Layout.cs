@@ -176,27 +176,38 @@ namespace DevExpress.XtraLayout
         }
         content = table;
       }
-      else
+      else if (LayoutMode == LayoutMode.Flow)
       {
-        var flow = new FlowLayoutPanel
-        {
-          FlowDirection = LayoutMode == LayoutMode.Flow ? FlowDirection.LeftToRight : FlowDirection.TopDown,
-          WrapContents = LayoutMode == LayoutMode.Flow,
-          AutoScroll = true,
-        };
+        var flow = new FlowLayoutPanel { FlowDirection = FlowDirection.LeftToRight, WrapContents = true, AutoSize = !fill };
         foreach (var item in Items)
         {
           flow.Controls.Add(item.Build(false));
         }
         content = flow;
       }
-      content.Dock = DockStyle.Fill;
+      else
+      {
+        // Regular: one item below the other, each as wide as the group.
+        var stack = new TableLayoutPanel { ColumnCount = 1, RowCount = Items.Count + 1, AutoScroll = fill, AutoSize = !fill };
+        stack.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100));
+        foreach (var item in Items)
+        {
+          stack.RowStyles.Add(new RowStyle(SizeType.AutoSize));
+          var control = item.Build(false);
+          control.Dock = DockStyle.Fill;
+          stack.Controls.Add(control);
+        }
+        stack.RowStyles.Add(new RowStyle(SizeType.Percent, 100));
+        content = stack;
+      }
+      content.Dock = fill ? DockStyle.Fill : DockStyle.None;
       content.Padding = Padding.ToWinForms();
       if (!GroupBordersVisible)
       {
         return content;
       }
-      var box = new GroupBox { Text = TextVisible ? Text : "", Dock = fill ? DockStyle.Fill : DockStyle.None };
+      var box = new GroupBox { Text = TextVisible ? Text : "", Dock = fill ? DockStyle.Fill : DockStyle.None, AutoSize = !fill };
+      content.Dock = DockStyle.Fill;
       box.Controls.Add(content);
       return box;
     }

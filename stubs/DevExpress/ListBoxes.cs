@@ -193,20 +193,19 @@ namespace DevExpress.XtraEditors
 
     public event EventHandler<CustomizeTemplatedItemEventArgs> CustomizeItem;
 
+    /// <summary>Raised before each item is drawn, with the width the item gets.</summary>
+    public new event MeasureItemEventHandler MeasureItem;
+
     protected override void OnSelectedValueChanged(EventArgs e)
     {
-      m_relay.Raised = true;
-      base.OnSelectedValueChanged(e);
+      if (m_relay.Raising) base.OnSelectedValueChanged(e);
     }
 
     protected override void OnSelectedIndexChanged(EventArgs e)
     {
-      m_relay.Raised = false;
       base.OnSelectedIndexChanged(e);
-      if (!m_relay.Raised)
-      {
-        OnSelectedValueChanged(EventArgs.Empty);
-      }
+      m_relay.Raising = true;
+      try { base.OnSelectedValueChanged(EventArgs.Empty); } finally { m_relay.Raising = false; }
       Invalidate();
     }
 
@@ -225,7 +224,7 @@ namespace DevExpress.XtraEditors
       {
         e.Graphics.FillRectangle(back, e.Bounds);
       }
-      OnMeasureItem(new MeasureItemEventArgs(e.Graphics, e.Index, ItemHeight) { ItemWidth = Math.Max(0, e.Bounds.Width - 6) });
+      MeasureItem?.Invoke(this, new MeasureItemEventArgs(e.Graphics, e.Index, ItemHeight) { ItemWidth = Math.Max(0, e.Bounds.Width - 6) });
       if (Templates.Count > 0)
       {
         var templatedItem = new TemplatedItem(Templates[0]);

@@ -96,6 +96,19 @@ namespace DevExpress.Utils
     public string FormatString { get => m_formatString; set { m_formatString = value ?? ""; Changed?.Invoke(this, EventArgs.Empty); } }
   }
 
+  /// <summary>String helpers that compare without regard to case in the invariant culture.</summary>
+  public static class StringExtensions
+  {
+    public static bool StartsWithInvariantCultureIgnoreCase(this string text, string value)
+      => text != null && text.StartsWith(value, StringComparison.InvariantCultureIgnoreCase);
+
+    public static int IndexOfInvariantCultureIgnoreCase(this string text, string value)
+      => text == null ? -1 : text.IndexOf(value, StringComparison.InvariantCultureIgnoreCase);
+
+    public static int IndexOfInvariantCultureIgnoreCase(this string text, string value, int startIndex)
+      => text == null ? -1 : text.IndexOf(value, startIndex, StringComparison.InvariantCultureIgnoreCase);
+  }
+
   /// <summary>DPI scale of the screen a control is shown on (1.0 at 96 dpi).</summary>
   public class DpiScale
   {

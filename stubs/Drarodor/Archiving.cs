@@ -88,6 +88,7 @@ namespace DRARODOR.StandIn
 
             // Mails archived before sending carry their customer/supplier when their files come afterwards.
             Partner partner = TakePending(emailId, option == 3);
+            bool wasPending = partner != null;
             if (partner == null)
             {
                 long presetCustomer = ToLong((string)mail.Element("customer_code")) ?? 0;
@@ -122,7 +123,9 @@ namespace DRARODOR.StandIn
             }
 
             if (option == 2)
-                AddPending(emailId, partner, subject);
+            {
+                if (!wasPending) AddPending(emailId, partner, subject);
+            }
             else
                 FileMail(mail, partner, subject, emailId);
             int value = Archived | (partner.FollowUp ? FollowUpFlag : 0);

@@ -160,9 +160,10 @@ namespace DRARODOR.StandIn
             List<string> addresses = ErpData.ParseEmailList(_env.Value("emailList"));
             bool exactOnly = _env.Has("no_domain_search");
             Func<Partner, bool> filter = null;
-            if (command == "order" || command == "offer" || command == "calendar_offer" || command == "open_folder_customer")
+            // Order, offer, calendar offer and inquiry are processes of a customer (the add-in's process choice).
+            if (command == "order" || command == "offer" || command == "calendar_offer" || command == "inquiry" || command == "open_folder_customer")
                 filter = p => !p.IsSupplier;
-            else if (command == "inquiry" || command == "open_folder_supplier")
+            else if (command == "open_folder_supplier")
                 filter = p => p.IsSupplier;
 
             string title = ViewTitle(command);
@@ -178,7 +179,7 @@ namespace DRARODOR.StandIn
             ChoiceEntry<Partner> chosen = StandInUi.ChooseOne(_env, "Adresse auswählen", entries, false);
             if (chosen == null)
             {
-                _env.Log(title + ": Auswahl abgebrochen");
+                _env.Log(title + ": keine Adresse ausgewählt");
                 return 0;
             }
             Partner partner = chosen.Value;
@@ -388,7 +389,7 @@ namespace DRARODOR.StandIn
             ChoiceEntry<TextBlock> chosen = StandInUi.ChooseOne(_env, "Textbaustein auswählen", entries, true);
             if (chosen == null)
             {
-                _env.Log("Textbaustein: Auswahl abgebrochen");
+                _env.Log("Textbaustein: keiner ausgewählt, keine Datei");
                 return 0;
             }
             string file = Path.Combine(_env.TempFolder, "DRARODORAddInTextBlocks.xml");
@@ -427,7 +428,7 @@ namespace DRARODOR.StandIn
             ChoiceEntry<Partner> chosen = StandInUi.ChooseOne(_env, supplier ? "Lieferant auswählen" : "Kunde auswählen", entries, true);
             if (chosen == null)
             {
-                _env.Log("Adresse: Auswahl abgebrochen");
+                _env.Log("Adresse: keine ausgewählt, keine Datei");
                 return 0;
             }
             Partner p = chosen.Value;

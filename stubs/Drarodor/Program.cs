@@ -64,6 +64,7 @@ namespace DRARODOR.StandIn
         {
             string exe = Assembly.GetEntryAssembly()?.Location;
             if (string.IsNullOrEmpty(exe)) exe = Environment.GetCommandLineArgs()[0];
+            exe = NativePath(exe);
             ProgramName = Path.GetFileNameWithoutExtension(exe);
             BaseFolder = Path.GetDirectoryName(Path.GetFullPath(exe));
             RawArguments = string.Join(" ", args);

@@ -51,9 +51,9 @@ namespace DRARODOR.StandIn
                 foreach (string token in choice.Split(';').Select(t => t.Trim()).Where(t => t.Length > 0))
                 {
                     if (token == "-1") return null;
-                    ChoiceEntry<T> entry = int.TryParse(token, out int index)
-                        ? (index >= 0 && index < entries.Count ? entries[index] : null)
-                        : entries.FirstOrDefault(e => e.Fits(token));
+                    ChoiceEntry<T> entry = entries.FirstOrDefault(e => e.Fits(token));
+                    if (entry == null && int.TryParse(token, out int index) && index >= 0 && index < entries.Count)
+                        entry = entries[index];
                     if (entry != null && !chosen.Contains(entry)) chosen.Add(entry);
                     if (!many && chosen.Count > 0) break;
                 }
@@ -116,8 +116,8 @@ namespace DRARODOR.StandIn
                 Size = new Size(560, 380);
                 StartPosition = FormStartPosition.CenterScreen;
                 var buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 40 };
-                var cancel = new Button { Text = "Abbrechen", DialogResult = DialogResult.Cancel };
-                var ok = new Button { Text = "Übernehmen", DialogResult = DialogResult.OK };
+                var cancel = new Button { Text = "Abbrechen", DialogResult = DialogResult.Cancel, AutoSize = true };
+                var ok = new Button { Text = "Übernehmen", DialogResult = DialogResult.OK, AutoSize = true };
                 buttons.Controls.Add(cancel);
                 buttons.Controls.Add(ok);
                 AcceptButton = ok;
@@ -157,6 +157,7 @@ namespace DRARODOR.StandIn
                 var box = new TextBox { Dock = DockStyle.Fill, Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, Text = text.Replace("\n", "\r\n").Replace("\r\r\n", "\r\n") };
                 var close = new Button { Text = "Schließen", Dock = DockStyle.Bottom, Height = 32 };
                 close.Click += (s, e) => Close();
+                Shown += (s, e) => { box.SelectionLength = 0; close.Focus(); };
                 Controls.Add(box);
                 Controls.Add(close);
                 CancelButton = close;

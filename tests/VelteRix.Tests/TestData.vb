@@ -3,11 +3,10 @@
 ''' </summary>
 Friend Module TestData
 
-    Friend ReadOnly Errors As New List(Of String)
-
     Friend Function CreateHandling(serverPath As String) As EmailReminderSettingsHandling
         Dim logger As New LoggingHelper(Sub(text, id)
-                                        End Sub, Sub(text, id) Errors.Add(text))
+                                        End Sub, Sub(text, id)
+                                                 End Sub)
         Return New EmailReminderSettingsHandling(New LanguageHelper(Nothing), logger, New PathesHelper With {.ServerPath = serverPath})
     End Function
 

@@ -108,8 +108,8 @@ Public Class RibbonEdit
                         ' An existing $Anrede$ placeholder is left alone, so pressing the button
                         ' again never adds a second salutation line.
                         If InStr(HTMLBody, "$Anrede$") <= 0 Then
-                            Dim Ptr As Long
-                            Dim Ptr2 As Long
+                            Dim Ptr As Integer
+                            Dim Ptr2 As Integer
                             ' Finds the opening body tag, then its closing ">". The loop moves
                             ' past each further tag that starts right after the previous ">", so
                             ' the placeholder lands inside the first run of nested opening tags.
@@ -353,7 +353,7 @@ PropLoop:           While (True)
                         ' An empty cell yields Nothing, which IsNullOrEmpty treats as no header.
                         CellValue = Cells.Value2
                         ' Release object references.
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(Cells) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
 
                         If Not String.IsNullOrEmpty(CellValue) Then
                             ' Header names are matched case-insensitively. Name1 goes into Fname,
@@ -378,7 +378,7 @@ PropLoop:           While (True)
                         End If
                     Next
                     ' Release object references.
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(Columns)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(Columns) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Columns)
 
                     ' Layout 1 counts only if row 8 has an "eMail" header. The other headers are
                     ' optional.
@@ -403,7 +403,7 @@ PropLoop:           While (True)
                         Cells = worksheet.Range(ColStr & "1")
                         CellValue = Cells.Value2
                         ' Release object references.
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(Cells) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
 
                         If Not String.IsNullOrEmpty(CellValue) Then
                             Select Case CellValue.ToUpper
@@ -423,7 +423,7 @@ PropLoop:           While (True)
                         End If
                     Next
                     ' Release object references.
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(Columns)
+                    If System.Runtime.InteropServices.Marshal.IsComObject(Columns) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Columns)
 
                     If Not String.IsNullOrEmpty(EMail) Then
                         startRow = 2
@@ -456,27 +456,27 @@ PropLoop:           While (True)
                             Cells = worksheet.Range(Cell)
                             NameValue = Cells.Value2
                             ' Release object references.
-                            System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(Cells) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
                         End If
                         If Not String.IsNullOrEmpty(Nname) Then
                             Cell = Nname & IndRowNo.ToString
                             Cells = worksheet.Range(Cell)
                             Salutation = Cells.Value2
                             ' Release object references.
-                            System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(Cells) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
                         End If
                         If Not String.IsNullOrEmpty(Adress) Then
                             Cell = Adress & IndRowNo.ToString
                             Cells = worksheet.Range(Cell)
                             Vname = Cells.Value2
                             ' Release object references.
-                            System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
+                            If System.Runtime.InteropServices.Marshal.IsComObject(Cells) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
                         End If
                         Cell = EMail & IndRowNo.ToString
                         Cells = worksheet.Range(Cell)
                         EMailValue = Cells.Value2
                         ' Release object references.
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(Cells) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
                         ' Rows with an invalid address, or rejected by CheckAndSetData, are
                         ' counted in notUsed and skipped. The remaining rows are still used.
                         If Me.IsValidEmail(EMailValue) Then
@@ -494,7 +494,7 @@ PropLoop:           While (True)
                                     LetterSubject = Cells.Value2
                                 End If
                                 ' Release object references.
-                                System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
+                                If System.Runtime.InteropServices.Marshal.IsComObject(Cells) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Cells)
                                 AllColumnData.Add(CustomerColumnData)
                             Next
 
@@ -531,13 +531,13 @@ PropLoop:           While (True)
                 workbook.Close(SaveChanges:=False)
                 ExcelApp.Quit()
                 ' Release object references.
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(Rows)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(usedRng)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(worksheet)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(worksheets)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(workbook)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(Workbooks)
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelApp)
+                If System.Runtime.InteropServices.Marshal.IsComObject(Rows) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Rows)
+                If System.Runtime.InteropServices.Marshal.IsComObject(usedRng) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(usedRng)
+                If System.Runtime.InteropServices.Marshal.IsComObject(worksheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(worksheet)
+                If System.Runtime.InteropServices.Marshal.IsComObject(worksheets) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(worksheets)
+                If System.Runtime.InteropServices.Marshal.IsComObject(workbook) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(workbook)
+                If System.Runtime.InteropServices.Marshal.IsComObject(Workbooks) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Workbooks)
+                If System.Runtime.InteropServices.Marshal.IsComObject(ExcelApp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelApp)
                 Me.HideProgressBar()
             Else
                 DRARODOR.WriteLog("RibbonEdit.CmdSendNewsletter_Click, Datei nicht gefunden.", 306)
@@ -576,8 +576,8 @@ PropLoop:           While (True)
                     If MailItem.BodyFormat = Outlook.OlBodyFormat.olFormatHTML Then
                         HTMLBody = MailItem.HTMLBody
                         If InStr(HTMLBody, "$Anrede$") <= 0 Then
-                            Dim Ptr As Long
-                            Dim Ptr2 As Long
+                            Dim Ptr As Integer
+                            Dim Ptr2 As Integer
                             Ptr2 = InStr(HTMLBody, "<body")
                             If Ptr2 > 0 Then
                                 Ptr = InStr(Ptr2, HTMLBody, ">")

@@ -430,19 +430,19 @@ Public Class FrmConnectToProjectManagement
         m_listBoxProjectManagementRowTemplate.Elements.Add(m_listBoxProjectManagementRowTemplateElementImage)
         m_listBoxProjectManagementRow.Templates.Add(m_listBoxProjectManagementRowTemplate)
 
-        m_buttonConnectToSelectedProjectManagementRow = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmConnectToProjectManagement.buttonConnectToSelectedProjectManagementRow"), Nothing)
+        m_buttonConnectToSelectedProjectManagementRow = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmConnectToProjectManagement.buttonConnectToSelectedProjectManagementRow"), CType(Nothing, Drawing.Font))
         m_buttonConnectToSelectedProjectManagementRow.Font = m_fontSettings
         m_buttonConnectToSelectedProjectManagementRow.Padding = New Padding(0)
         m_buttonConnectToSelectedProjectManagementRow.Margin = New Padding(0)
         m_tlpProjectManagement.Controls.Add(m_buttonConnectToSelectedProjectManagementRow, 4, 5)
 
-        m_buttonConnectToNewProjectManagementRow = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmConnectToProjectManagement.buttonConnectToNewProjectManagementRow"), Nothing)
+        m_buttonConnectToNewProjectManagementRow = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmConnectToProjectManagement.buttonConnectToNewProjectManagementRow"), CType(Nothing, Drawing.Font))
         m_buttonConnectToNewProjectManagementRow.Font = m_fontSettings
         m_buttonConnectToNewProjectManagementRow.Padding = New Padding(0)
         m_buttonConnectToNewProjectManagementRow.Margin = New Padding(0)
         m_tlpProjectManagement.Controls.Add(m_buttonConnectToNewProjectManagementRow, 4, 7)
 
-        m_buttonCopyToClipboard = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmConnectToProjectManagement.buttonCopyToClipboard"), Nothing)
+        m_buttonCopyToClipboard = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmConnectToProjectManagement.buttonCopyToClipboard"), CType(Nothing, Drawing.Font))
         m_buttonCopyToClipboard.Font = m_fontSettings
         m_buttonCopyToClipboard.Padding = New Padding(0)
         m_buttonCopyToClipboard.Margin = New Padding(0)
@@ -499,7 +499,7 @@ Public Class FrmConnectToProjectManagement
         m_tlpButtons.RowStyles.Add(New RowStyle(SizeType.Percent, 100))
         m_tlpMain.Controls.Add(m_tlpButtons, 1, 7)
 
-        m_buttonOpenPm = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmConnectToProjectManagement.buttonOpenProjectManagement"), Nothing)
+        m_buttonOpenPm = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmConnectToProjectManagement.buttonOpenProjectManagement"), CType(Nothing, Drawing.Font))
         m_buttonOpenPm.Font = m_fontSettings
         m_buttonOpenPm.Padding = New Padding(0)
         m_buttonOpenPm.Margin = New Padding(0)

@@ -141,7 +141,7 @@ Public Class FrmFunctionMissing
         m_tlpMain.Controls.Add(m_tlpButtons, 1, 7)
 
         ' The button text is the same for every show type.
-        m_buttonCancel = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmFunctionMissing.buttonEnd"), Nothing)
+        m_buttonCancel = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmFunctionMissing.buttonEnd"), CType(Nothing, Drawing.Font))
         m_buttonCancel.Font = m_fontInfo
         m_buttonCancel.Padding = New Padding(0)
         m_buttonCancel.Margin = New Padding(0)

@@ -197,7 +197,7 @@ Public Class FrmProjectManagementNewRow
         m_labelRowAddSharedWithHeader = New DRARODORDevExLabelInfoHeader(DRARODORGlobalsHelper.DRARODORGlob.GetResourceString("ui.frmProjectManagementNewRow.newRow.sharedWithHeader"), m_fontSettings)
         m_labelRowAddSharedWithHeader.Padding = New Padding(0, 4, 0, 0)
         m_tlpRowAdd.Controls.Add(m_labelRowAddSharedWithHeader, 1, 9)
-        m_listBoxRowAddSharedWith = New DRARODORDevExCheckedListBox(Nothing)
+        m_listBoxRowAddSharedWith = New DRARODORDevExCheckedListBox(CType(Nothing, Drawing.Font))
         m_listBoxRowAddSharedWith.Font = m_fontSettings
         m_tlpRowAdd.Controls.Add(m_listBoxRowAddSharedWith, 3, 9)
 
@@ -227,13 +227,13 @@ Public Class FrmProjectManagementNewRow
         m_tlpButtons = New DRARODORTableLayoutPanelSub(5, 2)
         m_tlpMain.Controls.Add(m_tlpButtons, 1, 5)
         '
-        m_buttonAdd = New DRARODORDevExButton(DRARODORGlobalsHelper.DRARODORGlob.GetResourceString("ui.frmProjectManagementNewRow.button.add"), Nothing)
+        m_buttonAdd = New DRARODORDevExButton(DRARODORGlobalsHelper.DRARODORGlob.GetResourceString("ui.frmProjectManagementNewRow.button.add"), CType(Nothing, Drawing.Font))
         m_buttonAdd.Font = m_fontSettings
         m_buttonAdd.Padding = New Padding(0)
         m_buttonAdd.Margin = New Padding(0)
         m_tlpButtons.Controls.Add(m_buttonAdd, 1, 0)
         '
-        m_buttonCancel = New DRARODORDevExButton(DRARODORGlobalsHelper.DRARODORGlob.GetResourceString("ui.frmProjectManagementNewRow.button.cancel"), Nothing)
+        m_buttonCancel = New DRARODORDevExButton(DRARODORGlobalsHelper.DRARODORGlob.GetResourceString("ui.frmProjectManagementNewRow.button.cancel"), CType(Nothing, Drawing.Font))
         m_buttonCancel.Font = m_fontSettings
         m_buttonCancel.Padding = New Padding(0)
         m_buttonCancel.Margin = New Padding(0)

@@ -221,7 +221,7 @@ Public Class FrmSettings
 
     ' Line breaks in the resource text are turned into spaces so the caption stays on one line
     ' inside the 22 px row.
-    m_buttonArchiveSettings = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmSettings.archive.settings").Replace(vbNewLine, " "), Nothing)
+    m_buttonArchiveSettings = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmSettings.archive.settings").Replace(vbNewLine, " "), CType(Nothing, Drawing.Font))
     m_buttonArchiveSettings.Margin = New Padding(m_buttonArchiveSettings.Margin.Left, 0, m_buttonArchiveSettings.Margin.Right, 0)
     m_tlpArchive.Controls.Add(m_buttonArchiveSettings, 1, 7)
 
@@ -251,7 +251,7 @@ Public Class FrmSettings
     m_labelResetSettingsInfo.Appearance.TextOptions.WordWrap = DevExpress.Utils.WordWrap.Wrap
     m_tlpResetSettings.Controls.Add(m_labelResetSettingsInfo, 1, 1)
 
-    m_buttonResetSettings = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmSettings.reset.button").Replace(vbNewLine, " "), Nothing)
+    m_buttonResetSettings = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.frmSettings.reset.button").Replace(vbNewLine, " "), CType(Nothing, Drawing.Font))
     m_buttonResetSettings.Margin = New Padding(m_buttonResetSettings.Margin.Left, 0, m_buttonResetSettings.Margin.Right, 0)
     m_tlpResetSettings.Controls.Add(m_buttonResetSettings, 1, 7)
 
@@ -309,13 +309,13 @@ Public Class FrmSettings
     m_tlpMain.Controls.Add(m_tlpButtons, 1, 7)
     m_tlpMain.SetColumnSpan(m_tlpButtons, 3)
 
-    m_buttonOk = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.action.ok"), Nothing)
+    m_buttonOk = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.action.ok"), CType(Nothing, Drawing.Font))
     ' No padding or margin, so the button is not inset within its 80 x 22 cell.
     m_buttonOk.Padding = New Padding(0)
     m_buttonOk.Margin = New Padding(0)
     m_tlpButtons.Controls.Add(m_buttonOk, 3, 3)
 
-    m_buttonCancel = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.action.cancel"), Nothing)
+    m_buttonCancel = New DRARODORDevExButton(DRARODORGlob.GetResourceString("ui.action.cancel"), CType(Nothing, Drawing.Font))
     m_buttonCancel.Padding = New Padding(0)
     m_buttonCancel.Margin = New Padding(0)
     m_tlpButtons.Controls.Add(m_buttonCancel, 5, 3)
