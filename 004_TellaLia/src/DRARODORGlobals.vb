@@ -159,7 +159,7 @@ Public Class DRARODORGlobals
         m_InstanceName = "DRARODOR"
         m_ShowName = "DRARODOR"
         m_SystemLanguageShort = System.Threading.Thread.CurrentThread.CurrentCulture.TwoLetterISOLanguageName
-        m_AppPath = System.AppDomain.CurrentDomain.BaseDirectory
+        m_AppPath = System.IO.Path.GetDirectoryName(New Uri(GetType(DRARODORGlobals).Assembly.CodeBase).LocalPath)
         Do While InStr(Len(m_AppPath), m_AppPath, "\") > 0
             m_AppPath = Left(m_AppPath, Len(m_AppPath) - 1)
         Loop

@@ -478,25 +478,25 @@ Public Class CWAAddressData
                             ' The node is an element.
                             Select Case .Name
                                 Case "customer_name1"
-                                    Me.m_Name1 = .ReadElementContentAsString
+                                    Me.m_Name1 = .ReadString
                                 Case "customer_name2"
-                                    Me.m_Name2 = .ReadElementContentAsString
+                                    Me.m_Name2 = .ReadString
                                 Case "post_code2"
-                                    Me.m_Postcode2 = .ReadElementContentAsString
+                                    Me.m_Postcode2 = .ReadString
                                 Case "street"
-                                    Me.m_Street = .ReadElementContentAsString
+                                    Me.m_Street = .ReadString
                                 Case "city_code1"
-                                    Me.m_CityCode1 = .ReadElementContentAsString
+                                    Me.m_CityCode1 = .ReadString
                                 Case "city_code2"
-                                    Me.m_CityCode2 = .ReadElementContentAsString
+                                    Me.m_CityCode2 = .ReadString
                                 Case "telephone"
-                                    Me.m_Telephone = .ReadElementContentAsString
+                                    Me.m_Telephone = .ReadString
                                 Case "fax"
-                                    Me.m_Fax = .ReadElementContentAsString
+                                    Me.m_Fax = .ReadString
                                 Case "email"
-                                    Me.m_Email = .ReadElementContentAsString
+                                    Me.m_Email = .ReadString
                                 Case "web"
-                                    Me.m_Web = .ReadElementContentAsString
+                                    Me.m_Web = .ReadString
                             End Select
                     End Select
                 End While
@@ -523,25 +523,25 @@ Public Class CWAAddressData
                             ' The node is an element.
                             Select Case .Name
                                 Case "supplier_name1"
-                                    Me.m_Name1 = .ReadElementContentAsString
+                                    Me.m_Name1 = .ReadString
                                 Case "supplier_name2"
-                                    Me.m_Name2 = .ReadElementContentAsString
+                                    Me.m_Name2 = .ReadString
                                 Case "post_code2"
-                                    Me.m_Postcode2 = .ReadElementContentAsString
+                                    Me.m_Postcode2 = .ReadString
                                 Case "street"
-                                    Me.m_Street = .ReadElementContentAsString
+                                    Me.m_Street = .ReadString
                                 Case "city_code1"
-                                    Me.m_CityCode1 = .ReadElementContentAsString
+                                    Me.m_CityCode1 = .ReadString
                                 Case "city_code2"
-                                    Me.m_CityCode2 = .ReadElementContentAsString
+                                    Me.m_CityCode2 = .ReadString
                                 Case "telephone"
-                                    Me.m_Telephone = .ReadElementContentAsString
+                                    Me.m_Telephone = .ReadString
                                 Case "fax"
-                                    Me.m_Fax = .ReadElementContentAsString
+                                    Me.m_Fax = .ReadString
                                 Case "email"
-                                    Me.m_Email = .ReadElementContentAsString
+                                    Me.m_Email = .ReadString
                                 Case "web"
-                                    Me.m_Web = .ReadElementContentAsString
+                                    Me.m_Web = .ReadString
                             End Select
                     End Select
                 End While

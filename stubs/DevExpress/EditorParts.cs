@@ -290,7 +290,7 @@ namespace DevExpress.XtraEditors.Repository
     }
   }
 
-  /// <summary>Bounds of a spin editor; MinValue = MaxValue = 0 means no bounds.</summary>
+  /// <summary>Bounds of a spin editor; a bound left at 0 (e.g. only MinValue set) does not limit.</summary>
   public class RepositoryItemSpinEdit : RepositoryItemTextEdit
   {
     private decimal m_minValue;
@@ -305,9 +305,8 @@ namespace DevExpress.XtraEditors.Repository
     {
       base.Apply();
       var spin = (NumericUpDown)Owner;
-      bool unbounded = m_minValue == 0 && m_maxValue == 0;
-      decimal min = unbounded ? -1000000000m : m_minValue;
-      decimal max = unbounded ? 1000000000m : Math.Max(m_minValue, m_maxValue);
+      decimal min = m_minValue == 0 && m_maxValue == 0 ? -1000000000m : m_minValue;
+      decimal max = m_maxValue > m_minValue ? m_maxValue : m_maxValue == 0 ? 1000000000m : m_minValue;
       spin.Maximum = Math.Max(max, spin.Minimum);
       spin.Minimum = min;
       spin.Maximum = max;

@@ -18,7 +18,7 @@ namespace DevExpress.XtraEditors
   public enum LabelAutoSizeMode { Default, None, Horizontal, Vertical }
   public enum ImageLocation { Default, TopCenter, TopLeft, TopRight, MiddleCenter, MiddleLeft, MiddleRight, BottomCenter, BottomLeft, BottomRight }
 
-  /// <summary>One tooltip component per form part; shows the string a control was given.</summary>
+  /// <summary>One shared tooltip component; it keeps and shows the string each control was given.</summary>
   internal static class EditorToolTips
   {
     private static readonly System.Windows.Forms.ToolTip s_toolTip = new System.Windows.Forms.ToolTip();
@@ -32,15 +32,6 @@ namespace DevExpress.XtraEditors
       s_texts.Add(control, text ?? "");
       s_toolTip.SetToolTip(control, text);
     }
-  }
-
-  /// <summary>
-  /// Makes SelectedValueChanged follow each selection change exactly once on either runtime: the
-  /// runtime's own raises are dropped and one is raised after SelectedIndexChanged.
-  /// </summary>
-  internal sealed class SelectedValueRelay
-  {
-    internal bool Raising;
   }
 
   public class XtraForm : Form
@@ -138,7 +129,7 @@ namespace DevExpress.XtraEditors
 
   public class ComboBoxEdit : ComboBox
   {
-    private readonly SelectedValueRelay m_relay = new SelectedValueRelay();
+    private bool m_raisingValueChanged;
 
     public ComboBoxEdit()
     {
@@ -149,16 +140,20 @@ namespace DevExpress.XtraEditors
 
     public string ToolTip { get => EditorToolTips.Get(this); set => EditorToolTips.Set(this, value); }
 
+    /// <summary>
+    /// SelectedValueChanged follows each selection change exactly once on either runtime: the
+    /// runtime's own raises are dropped and one is raised after SelectedIndexChanged.
+    /// </summary>
     protected override void OnSelectedValueChanged(EventArgs e)
     {
-      if (m_relay.Raising) base.OnSelectedValueChanged(e);
+      if (m_raisingValueChanged) base.OnSelectedValueChanged(e);
     }
 
     protected override void OnSelectedIndexChanged(EventArgs e)
     {
       base.OnSelectedIndexChanged(e);
-      m_relay.Raising = true;
-      try { base.OnSelectedValueChanged(EventArgs.Empty); } finally { m_relay.Raising = false; }
+      m_raisingValueChanged = true;
+      try { base.OnSelectedValueChanged(EventArgs.Empty); } finally { m_raisingValueChanged = false; }
     }
   }
 

@@ -217,13 +217,23 @@ namespace DevExpress.XtraLayout
   {
   }
 
-  /// <summary>Hosts the item tree of Root; the WinForms containers are rebuilt after each change.</summary>
+  /// <summary>
+  /// Hosts the item tree of Root; the WinForms containers are built when the handle is created and
+  /// rebuilt after later changes, once the caller has set the new item's options.
+  /// </summary>
   public class LayoutControl : ContainerControl
   {
+    private bool m_rebuildPending;
+
     public LayoutControl()
     {
       Root = new LayoutControlGroup { GroupBordersVisible = false };
-      Root.Changed += (s, e) => Rebuild();
+      Root.Changed += (s, e) =>
+      {
+        if (!IsHandleCreated || m_rebuildPending) return;
+        m_rebuildPending = true;
+        BeginInvoke(new Action(Rebuild));
+      };
     }
 
     public LayoutControlGroup Root { get; }
@@ -240,6 +250,7 @@ namespace DevExpress.XtraLayout
 
     private void Rebuild()
     {
+      m_rebuildPending = false;
       SuspendLayout();
       var old = Controls.Cast<System.Windows.Forms.Control>().ToList();
       Controls.Clear();

@@ -157,7 +157,7 @@ namespace DevExpress.XtraEditors
   /// </summary>
   public class ImageListBoxControl : ListBox
   {
-    private readonly SelectedValueRelay m_relay = new SelectedValueRelay();
+    private bool m_raisingValueChanged;
     private BorderStyles m_borderStyle;
 
     public ImageListBoxControl()
@@ -196,16 +196,20 @@ namespace DevExpress.XtraEditors
     /// <summary>Raised before each item is drawn, with the width the item gets.</summary>
     public new event MeasureItemEventHandler MeasureItem;
 
+    /// <summary>
+    /// SelectedValueChanged follows each selection change exactly once on either runtime: the
+    /// runtime's own raises are dropped and one is raised after SelectedIndexChanged.
+    /// </summary>
     protected override void OnSelectedValueChanged(EventArgs e)
     {
-      if (m_relay.Raising) base.OnSelectedValueChanged(e);
+      if (m_raisingValueChanged) base.OnSelectedValueChanged(e);
     }
 
     protected override void OnSelectedIndexChanged(EventArgs e)
     {
       base.OnSelectedIndexChanged(e);
-      m_relay.Raising = true;
-      try { base.OnSelectedValueChanged(EventArgs.Empty); } finally { m_relay.Raising = false; }
+      m_raisingValueChanged = true;
+      try { base.OnSelectedValueChanged(EventArgs.Empty); } finally { m_raisingValueChanged = false; }
       Invalidate();
     }
 

@@ -16,8 +16,6 @@ namespace Microsoft.Office.Interop.Excel
     {
         public Application() { Workbooks = new Workbooks(this); }
         public Workbooks Workbooks { get; }
-        public bool Visible { get; set; }
-        public bool DisplayAlerts { get; set; } = true;
         public void Quit() { foreach (var wb in Workbooks.Cast<Workbook>().ToList()) wb.Close(false); }
     }
 
@@ -57,7 +55,6 @@ namespace Microsoft.Office.Interop.Excel
         public string FullName { get; }
         public string Name => Path.GetFileName(FullName);
         public Sheets Worksheets { get; }
-        public Sheets Sheets => Worksheets;
         public void Close(object SaveChanges = null, object Filename = null, object RouteWorkbook = null) => _owner.Remove(this);
     }
 
@@ -126,9 +123,6 @@ namespace Microsoft.Office.Interop.Excel
             _sheet = sheet; _r1 = r1; _c1 = c1; _r2 = r2; _c2 = c2; _rows = rows; _cols = cols;
         }
 
-        public Worksheet Worksheet => _sheet;
-        public int Row => _r1;
-        public int Column => _c1;
         public Range Rows => new Range(_sheet, _r1, _c1, _r2, _c2, rows: true);
         public Range Columns => new Range(_sheet, _r1, _c1, _r2, _c2, cols: true);
         /// <summary>Cells of the area; for Rows/Columns the number of rows/columns.</summary>
@@ -167,8 +161,6 @@ namespace Microsoft.Office.Interop.Excel
             }
         }
 
-        public object Value => Value2;
-        public string Text => Convert.ToString(_r1 == _r2 && _c1 == _c2 ? _sheet.Cell(_r1, _c1) : null) ?? "";
 
         public IEnumerator GetEnumerator()
         {

@@ -67,7 +67,6 @@ namespace Microsoft.Office.Interop.Outlook
         public Inspectors Inspectors { get; }
         public NameSpace Session => _session;
         public string Version => "16.0.0.0";
-        public string Name => "Outlook";
 
         public event ApplicationEvents_11_ItemSendEventHandler ItemSend;
         public event ApplicationEvents_11_ItemLoadEventHandler ItemLoad;
@@ -99,9 +98,6 @@ namespace Microsoft.Office.Interop.Outlook
             return cancel;
         }
 
-        internal void RaiseItemLoad(object item) => ItemLoad?.Invoke(item);
-        [System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)]
-        public void RaiseStartup() => Startup?.Invoke();
     }
 
     public class NameSpace
@@ -123,8 +119,6 @@ namespace Microsoft.Office.Interop.Outlook
 
         public object GetItemFromID(string EntryIDItem, object EntryIDStore = null)
             => (object)Application.Store.FindMail(EntryIDItem) ?? throw new COMException("Das Element wurde nicht gefunden: " + EntryIDItem);
-
-        public MAPIFolder GetFolderFromID(string EntryIDFolder, object EntryIDStore = null) => Application.Store.GetFolder(EntryIDFolder);
 
         public Recipient CreateRecipient(string RecipientName) => Recipient.Parse(Application, RecipientName, OlMailRecipientType.olTo);
     }
@@ -149,12 +143,6 @@ namespace Microsoft.Office.Interop.Outlook
             return e;
         }
 
-        internal void Remove(Explorer e)
-        {
-            _list.Remove(e);
-            if (Active == e) Active = _list.LastOrDefault();
-        }
-
         public IEnumerator GetEnumerator() => _list.ToList().GetEnumerator();
     }
 
@@ -175,11 +163,9 @@ namespace Microsoft.Office.Interop.Outlook
             get => _folder;
             set { _folder = value; Selection.Set(Enumerable.Empty<object>()); SelectionChange?.Invoke(); }
         }
-        public string Caption => _folder?.Name;
 
         public event ExplorerEvents_10_InlineResponseEventHandler InlineResponse;
         public event ExplorerEvents_10_SelectionChangeEventHandler SelectionChange;
-        public event EventHandler Closed;
 
         /// <summary>Host: sets the selected items (the mail list's selection).</summary>
         public void SetSelection(IEnumerable<object> items)
@@ -192,12 +178,6 @@ namespace Microsoft.Office.Interop.Outlook
         public void RaiseInlineResponse(object item) => InlineResponse?.Invoke(item);
 
         public void Activate() => Application.Explorers.Active = this;
-
-        public void Close()
-        {
-            Application.Explorers.Remove(this);
-            Closed?.Invoke(this, EventArgs.Empty);
-        }
     }
 
     /// <summary>The selected items of an explorer, 1-based.</summary>
@@ -267,7 +247,6 @@ namespace Microsoft.Office.Interop.Outlook
         public int Top { get; set; } = 100;
         public int Width { get; set; } = 800;
         public int Height { get; set; } = 600;
-        public string Caption => ((MailItem)CurrentItem).Subject;
         public bool IsClosed { get; private set; }
 
         /// <summary>The mail body as a Word document: text written into it becomes the mail's body.</summary>

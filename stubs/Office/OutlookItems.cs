@@ -159,7 +159,6 @@ namespace Microsoft.Office.Interop.Outlook
         public NameSpace Session => Application.Session;
         public object Parent => _folder ?? _newFolder;
         public string EntryID { get; private set; } = "";
-        public string MessageClass => "IPM.Note";
         public bool Saved { get; internal set; }
         public bool Sent => _sentOn.HasValue;
         public bool Submitted { get; private set; }
@@ -170,7 +169,6 @@ namespace Microsoft.Office.Interop.Outlook
         public DateTime SentOn => _sentOn ?? NoDate;
         public DateTime ReceivedTime => _receivedTime ?? _sentOn ?? NoDate;
         internal bool HasReceivedTime => _receivedTime.HasValue;
-        public DateTime CreationTime => _receivedTime ?? _sentOn ?? DateTime.Now;
 
         // Body and HTMLBody: whichever was set last is kept; the other is derived from it.
         internal string RawBody { get; private set; }
@@ -404,7 +402,6 @@ namespace Microsoft.Office.Interop.Outlook
             return r;
         }
         public void Remove(int Index) { _list.RemoveAt(Index - 1); _mail.Changed(); }
-        public bool ResolveAll() => true;
         public IEnumerator GetEnumerator() => _list.ToList().GetEnumerator();
     }
 
@@ -437,8 +434,6 @@ namespace Microsoft.Office.Interop.Outlook
         public string Name { get; }
         public string Address { get; }
         public int Type { get; set; }
-        public bool Resolved => true;
-        public bool Resolve() => true;
         public AddressEntry AddressEntry { get; }
         public PropertyAccessor PropertyAccessor => AddressEntry.PropertyAccessor;
     }

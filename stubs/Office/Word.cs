@@ -30,9 +30,6 @@ namespace Microsoft.Office.Interop.Word
         public Document ActiveDocument => Documents.Active ?? throw new COMException("Es ist kein Dokument geöffnet.");
         public Selection Selection => ActiveDocument.Selection;
         public bool ScreenUpdating { get; set; } = true;
-        public bool Visible { get; set; }
-        public string Name => "Microsoft Word";
-        public Template NormalTemplate => new Template(TemplateFolder);
 
         public void Quit(object SaveChanges = null, object OriginalFormat = null, object RouteDocument = null)
         {
@@ -181,7 +178,6 @@ namespace Microsoft.Office.Interop.Word
         public void Select() { Document.Selection.Start = _start; Document.Selection.End = _end; }
 
         public void InsertAfter(string Text) { Document.Replace(_end, _end, Text); _end += Norm(Text).Length; }
-        public void InsertBefore(string Text) { Document.Replace(_start, _start, Text); _end += Norm(Text).Length; }
         public void InsertParagraphAfter() => InsertAfter("\n");
     }
 

@@ -60,7 +60,9 @@ namespace OfficeHost
         {
             assemblyPath = Path.GetFullPath(assemblyPath);
             Dirs.Add(Path.GetDirectoryName(assemblyPath));
-            var asm = Assembly.LoadFrom(assemblyPath);
+            // An add-in assembly the caller (a test) already loaded is used as it is, so its statics are shared.
+            var name = AssemblyName.GetAssemblyName(assemblyPath).Name;
+            var asm = AppDomain.CurrentDomain.GetAssemblies().FirstOrDefault(a => a.GetName().Name == name) ?? Assembly.LoadFrom(assemblyPath);
             Type[] types;
             try { types = asm.GetTypes(); }
             catch (ReflectionTypeLoadException ex) { types = ex.Types.Where(t => t != null).ToArray(); }

@@ -42,10 +42,10 @@ namespace OfficeHost
             _list.Columns.Add("Datum", 130);
             _list.Columns.Add("Kategorien", 120);
             _list.Columns.Add("Anlagen", 60);
-            var right = new SplitContainer { Dock = DockStyle.Fill, Orientation = Orientation.Horizontal, SplitterDistance = 300 };
+            var right = new SplitContainer { Dock = DockStyle.Fill, Orientation = Orientation.Horizontal };
             right.Panel1.Controls.Add(_list);
             right.Panel2.Controls.Add(_preview);
-            var split = new SplitContainer { Dock = DockStyle.Fill, SplitterDistance = 220 };
+            var split = new SplitContainer { Dock = DockStyle.Fill, FixedPanel = FixedPanel.Panel1 };
             split.Panel1.Controls.Add(_tree);
             split.Panel2.Controls.Add(right);
             var statusBar = new StatusStrip();
@@ -69,6 +69,7 @@ namespace OfficeHost
                 foreach (var f in OwnedForms.ToList()) f.Close();
                 Log.Try("Shutdown", () => { session.Shutdown(); return 0; }, 0);
             };
+            Load += (s, e) => { split.SplitterDistance = 220; right.SplitterDistance = right.Height * 3 / 5; };
             RefreshAll();
             _ribbon.Rebuild();
         }

@@ -84,14 +84,19 @@ namespace OfficeHost
                         foreach (var c in g.Items.Where(c => c.Visible)) AddDesigner(box, c);
                     }
                 }
-            foreach (TabPage p in TabPages) if ((string)p.Tag == (selected ?? _session.RibbonUI.ActiveTabId)) SelectedTab = p;
+            foreach (TabPage p in TabPages)
+            {
+                if ((string)p.Tag == (selected ?? _session.RibbonUI.ActiveTabId)) SelectedTab = p;
+                foreach (GroupBox g in p.Controls[0].Controls)
+                    g.Width = Math.Max(60, g.Controls[0].Controls.Cast<Control>().Sum(c => c.PreferredSize.Width + c.Margin.Horizontal) + 16);
+            }
             ResumeLayout();
         }
 
         private TabPage Page(string text, string id)
         {
             var page = new TabPage(text) { Tag = id };
-            page.Controls.Add(new FlowLayoutPanel { Dock = DockStyle.Fill, WrapContents = false, AutoScroll = true });
+            page.Controls.Add(new FlowLayoutPanel { Dock = DockStyle.Fill, WrapContents = false });
             TabPages.Add(page);
             return page;
         }
@@ -99,7 +104,7 @@ namespace OfficeHost
         private static FlowLayoutPanel Group(TabPage page, string label)
         {
             var box = new GroupBox { Text = label, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, Height = 95 };
-            var flow = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, WrapContents = true, FlowDirection = FlowDirection.TopDown, MaximumSize = new Size(0, 80) };
+            var flow = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, WrapContents = false, FlowDirection = FlowDirection.LeftToRight };
             box.Controls.Add(flow);
             page.Controls[0].Controls.Add(box);
             return flow;

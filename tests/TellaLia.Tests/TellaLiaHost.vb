@@ -111,6 +111,7 @@ Public Class TellaLiaHost
     Public Sub Dispose() Implements IDisposable.Dispose
         OnUi(Sub() Session.Shutdown())
         Environment.SetEnvironmentVariable("DRARODOR_STANDIN_CHOICE", Nothing)
+        Directory.Delete(Root, True)
     End Sub
 End Class
 

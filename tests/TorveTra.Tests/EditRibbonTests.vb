@@ -58,7 +58,7 @@ Public Class EditRibbonTests
         Dim sent = SentMails("Anfrage Flanschlager")
         Assert.Equal(2, sent.Count)
         Dim petersen = sent.Single(Function(m) m.Recipients(1).Address = "j.petersen@stahlhandel-nord.test")
-        Assert.Matches("<p>Sehr geehrter Herr Petersen<br><br>bitte um Ihr Angebot", petersen.HTMLBody)
+        Assert.Contains("<p>Sehr geehrter Herr Petersen,<br><br>bitte um Ihr Angebot", petersen.HTMLBody)
         Assert.Contains("Sehr geehrter Herr Weiss", sent.Single(Function(m) m.Recipients(1).Address = "p.weiss@schrauben-weiss.test").HTMLBody)
         Assert.True(insp.IsClosed)
     End Sub
@@ -82,7 +82,7 @@ Public Class EditRibbonTests
         Dim sent = SentMails("Neuheiten 2027")
         Assert.Equal(2, sent.Count)
         Dim funke = sent.Single(Function(m) m.Recipients.Count = 1 AndAlso m.Recipients(1).Address = "funke@postfach-mail.test")
-        Assert.Matches("Sehr geehrte Frau Funke<br><br>Neues für Elektro Funke e.K.", funke.HTMLBody)
+        Assert.Contains("<p>Sehr geehrte Frau Funke,<br><br>Neues für Elektro Funke e.K..</p>", funke.HTMLBody)
     End Sub
 
     <Fact>

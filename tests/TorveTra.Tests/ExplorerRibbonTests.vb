@@ -62,8 +62,8 @@ Public Class ExplorerRibbonTests
 
     <Fact>
     Public Sub DoArchive_SetsTheCategoryByTheArchiveExitCode()
-        ' 2 = archiviert (Kunde gefunden), 1 = ignoriert (keine Adresse gefunden)
-        For Each c In {("Bestellung zu A-2026-1001", "in DRARODOR archiviert"), ("Werbung", "für DRARODOR ignoriert")}
+        ' 2 = archiviert (Kunde gefunden), 1 = ignoriert (keine Adresse gefunden), 5 = ignoriert (nur eigene Adressen)
+        For Each c In {("Bestellung zu A-2026-1001", "in DRARODOR archiviert"), ("Werbung", "für DRARODOR ignoriert"), ("Intern", "für DRARODOR ignoriert")}
             m_Fx.Run(Sub() m_Fx.Session.Select(c.Item1))
             m_Fx.Click("RibbonExplorer", "CmdDoArchive", m_Fx.Session.Explorer)
             Dim mail = m_Fx.App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Cast(Of Outlook.MailItem)().First(Function(m) m.Subject = c.Item1)
@@ -75,6 +75,8 @@ Public Class ExplorerRibbonTests
     <Fact>
     Public Sub Settings_ArchiveSettingsGoToServerAndBack_AndConfigIsWritten()
         Dim serverFile = Path.Combine(DRARODORGlobalsHelper.DRARODOR.ServerPath, "WelleRex.Archiv.Server.XML")
+        Dim noAuto = Path.Combine(m_Fx.DrarodorPath, "DRARODORArchiv_EmailAddrNoAutoDetect.ini")
+        Dim before = File.ReadAllText(noAuto)
         m_Fx.Click("RibbonExplorer", "CmdSettings", m_Fx.Session.Explorer,
                    TorveTraFixture.Press("CmdArchiveSettings"),
                    Sub(f)
@@ -87,7 +89,8 @@ Public Class ExplorerRibbonTests
                    End Sub,
                    TorveTraFixture.Press("CmdOk"))
         Assert.Contains("newsletter@beispiel-werke.test", File.ReadAllText(serverFile))
-        Assert.Equal("newsletter@beispiel-werke.test", File.ReadAllText(Path.Combine(m_Fx.DrarodorPath, "DRARODORArchiv_EmailAddrNoAutoDetect.ini")))
+        Assert.Equal("newsletter@beispiel-werke.test", File.ReadAllText(noAuto))
+        File.WriteAllText(noAuto, before)
         Dim config = XDocument.Load(Path.Combine(DRARODORGlobalsHelper.DRARODOR.AppDataPath, "WelleRex.xml"))
         Assert.Equal("True", config.Root.<email_archiv>.@archiv_on)
     End Sub

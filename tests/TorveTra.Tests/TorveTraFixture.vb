@@ -35,7 +35,8 @@ Public Class TorveTraFixture
         File.WriteAllText(Path.Combine(store, "accounts.txt"), "Katrin Weber <" & OwnAddress & ">")
         WriteMail(store, "m1", "t.berger@muster-maschinenbau.test", "Bestellung zu A-2026-1001")
         WriteMail(store, "m2", "info@unbekannt-firma.test", "Werbung")
-        WriteMail(store, "m3", "j.petersen@stahlhandel-nord.test", "Preisliste", "t.berger@muster-maschinenbau.test")
+        WriteMail(store, "m3", "j.petersen@stahlhandel-nord.test", "Preisliste")
+        WriteMail(store, "m4", "kollege@beispiel-werke.test", "Intern")
 
         Dim ready As New ManualResetEvent(False)
         Dim invoker As Control = Nothing
@@ -56,7 +57,7 @@ Public Class TorveTraFixture
         Run(Sub() s = OutlookSession.Start(dll, store))
         Session = s
         ' Der Timer der Ribbons ruft Initialize: erst der Hinweis, dann die Frage nach der eigenen Adresse.
-        RunUntil(Function() DRARODORGlobalsHelper.DRARODOR.IsInitalized, AddressOf Ok, Input(OwnAddress))
+        Assert.Equal(2, RunUntil(Function() DRARODORGlobalsHelper.DRARODOR.IsInitalized, AddressOf Ok, Input(OwnAddress)))
     End Sub
 
     Public Shared ReadOnly Property RepoRoot As String
@@ -90,8 +91,9 @@ Public Class TorveTraFixture
     ''' <summary>Führt action auf dem UI-Thread aus; jeder modale Dialog bekommt die nächste Antwort.</summary>
     Public Sub Run(action As Action, ParamArray answers() As Action(Of Form))
         Dim done As IAsyncResult = m_Invoker.BeginInvoke(action)
-        RunUntil(Function() done.IsCompleted, answers)
+        Dim given = RunUntil(Function() done.IsCompleted, answers)
         m_Invoker.EndInvoke(done)
+        Assert.Equal(answers.Length, given)
     End Sub
 
     ''' <summary>Wartet (höchstens 90 s), bis eine externe Aktion fertig ist, z.B. ein Aufruf des Stand-ins.</summary>
@@ -103,7 +105,7 @@ Public Class TorveTraFixture
         Loop
     End Sub
 
-    Private Sub RunUntil(finished As Func(Of Boolean), ParamArray answers() As Action(Of Form))
+    Private Function RunUntil(finished As Func(Of Boolean), ParamArray answers() As Action(Of Form)) As Integer
         ' Je Dialog die Nummer der Antwort, die er zuletzt bekam; ein Dialog, über dem inzwischen ein anderer
         ' beantwortet wurde, ist wieder dran (z.B. Einstellungen nach den Archiveinstellungen).
         Dim answered As New Dictionary(Of Form, Integer)
@@ -122,8 +124,8 @@ Public Class TorveTraFixture
             End If
             Thread.Sleep(50)
         Loop
-        Assert.Equal(answers.Length, given)
-    End Sub
+        Return given
+    End Function
 
     ' Antworten auf Dialoge
     Public Shared Sub Ok(f As Form)
@@ -158,10 +160,9 @@ Public Class TorveTraFixture
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Controls(x)))
     End Function
 
-    Public Shared Sub WriteMail(store As String, id As String, fromAddress As String, subject As String, Optional cc As String = Nothing)
+    Private Shared Sub WriteMail(store As String, id As String, fromAddress As String, subject As String)
         File.WriteAllText(Path.Combine(store, "Inbox", id & ".mail.xml"),
             "<mail><from address=""" & fromAddress & """ /><to name=""Katrin Weber"" address=""" & OwnAddress & """ />" &
-            If(cc Is Nothing, "", "<cc address=""" & cc & """ />") &
             "<subject>" & subject & "</subject><sent>2026-12-01T10:15:00</sent><received>2026-12-01T10:16:00</received><body>Hallo</body></mail>")
     End Sub
 

@@ -223,29 +223,29 @@ PropLoop:           While (True)
                             Do While Not SupplierNode Is Nothing
                                 If SupplierNode.Name = "supplier" And SupplierNode.NodeType = XmlNodeType.Element Then
                                     XEleSup = SupplierNode
-                                    If XEleSup.Attributes.Item("name") IsNot Nothing Then
-                                        Recipient.SupName = XEleSup.Attributes.Item("name").Value
+                                    If XEleSup.Attributes("name") IsNot Nothing Then
+                                        Recipient.SupName = XEleSup.Attributes("name").Value
                                     End If
-                                    If XEleSup.Attributes.Item("salutation") IsNot Nothing Then
-                                        Recipient.SupSalutation = XEleSup.Attributes.Item("salutation").Value
+                                    If XEleSup.Attributes("salutation") IsNot Nothing Then
+                                        Recipient.SupSalutation = XEleSup.Attributes("salutation").Value
                                     End If
-                                    If XEleSup.Attributes.Item("email") IsNot Nothing Then
-                                        Recipient.SupEmail = XEleSup.Attributes.Item("email").Value
+                                    If XEleSup.Attributes("email") IsNot Nothing Then
+                                        Recipient.SupEmail = XEleSup.Attributes("email").Value
                                     End If
                                 End If
                                 If SupplierNode.Name = "contact_person" And SupplierNode.NodeType = XmlNodeType.Element Then
                                     XEleCp = SupplierNode
-                                    If XEleCp.Attributes.Item("description") IsNot Nothing Then
-                                        Recipient.CpDescription = XEleCp.Attributes.Item("description").Value
+                                    If XEleCp.Attributes("description") IsNot Nothing Then
+                                        Recipient.CpDescription = XEleCp.Attributes("description").Value
                                     End If
-                                    If XEleCp.Attributes.Item("salutation") IsNot Nothing Then
-                                        Recipient.CpSalutation = XEleCp.Attributes.Item("salutation").Value
+                                    If XEleCp.Attributes("salutation") IsNot Nothing Then
+                                        Recipient.CpSalutation = XEleCp.Attributes("salutation").Value
                                     End If
-                                    If XEleCp.Attributes.Item("name") IsNot Nothing Then
-                                        Recipient.CpName = XEleCp.Attributes.Item("name").Value
+                                    If XEleCp.Attributes("name") IsNot Nothing Then
+                                        Recipient.CpName = XEleCp.Attributes("name").Value
                                     End If
-                                    If XEleCp.Attributes.Item("email") IsNot Nothing Then
-                                        Recipient.CpEmail = XEleCp.Attributes.Item("email").Value
+                                    If XEleCp.Attributes("email") IsNot Nothing Then
+                                        Recipient.CpEmail = XEleCp.Attributes("email").Value
                                     End If
                                 End If
                                 SupplierNode = SupplierNode.NextSibling

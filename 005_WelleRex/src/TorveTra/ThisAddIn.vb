@@ -224,7 +224,7 @@ Public NotInheritable Class ThisAddIn
         DRARODORGlobalsHelper.DRARODOR.WriteSystemLog("ThisAddIn m_Explorers_NewInspector End", 13)
     End Sub
 
-    Private Sub OnItemSend(Item As Object, ByRef Cancel As Boolean)
+    Private Sub OnItemSend(Item As Object, ByRef Cancel As Boolean) Handles Application.ItemSend
         Dim Archivable As Integer
         Dim FolderFound As Boolean
         Dim EmailId As String
