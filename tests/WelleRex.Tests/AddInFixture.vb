@@ -39,9 +39,11 @@ Public Class AddInFixture
             "<mail><from name=""Anna Berg"" address=""anna.berg@kunde.example"" /><to name=""Max Muster"" address=""max.muster@firma.example"" />" &
             "<subject>Anfrage Schrauben</subject><sent>2026-12-01T10:15:00</sent><received>2026-12-01T10:16:00</received><body>2 Stk. Art. 4711</body></mail>")
 
+        File.AppendAllText("/tmp/wr/dbg.txt", "vor Start: " & Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & " " & AppDomain.CurrentDomain.FriendlyName & vbLf)
         Session = OutlookSession.Start(GetType(ThisAddIn).Assembly.Location, store)
         ' Der Start-Timer setzt refreshFromTimer und ruft Invalidate; der Host fragt dann getVisible
         ' der Tabs ab, und erst das initialisiert DRARODORGlob.
+        File.AppendAllText("/tmp/wr/dbg.txt", "nach Start: " & DRARODORGlob.AddInData.AppDataPath & " " & Environment.GetEnvironmentVariable("XDG_CONFIG_HOME") & vbLf)
         AddHandler Session.RibbonUI.Invalidated, AddressOf RibbonInvalidated
         Dim until = Date.Now.AddSeconds(60)
         Do Until DRARODORGlob.IsInitalized OrElse Date.Now > until
