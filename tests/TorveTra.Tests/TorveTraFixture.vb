@@ -179,6 +179,7 @@ Public Class TorveTraFixture
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Run(Sub() Session.Shutdown())
+            Directory.Delete(Root, True)
         Catch ex As Exception
         End Try
     End Sub
