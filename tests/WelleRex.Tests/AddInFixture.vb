@@ -21,7 +21,6 @@ Public Class AddInFixture
 
     Public Sub New()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Folder, "config"))
-        File.AppendAllText("/tmp/wr/dbg.txt", Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & " " & Environment.StackTrace & vbLf)
         CopyFolder(Path.Combine(RepoRoot(), "build", "DRARODOR"), DrarodorFolder)
         WriteRights(AllRights)
         Translation.Start()
@@ -39,13 +38,20 @@ Public Class AddInFixture
             "<mail><from name=""Anna Berg"" address=""anna.berg@kunde.example"" /><to name=""Max Muster"" address=""max.muster@firma.example"" />" &
             "<subject>Anfrage Schrauben</subject><sent>2026-12-01T10:15:00</sent><received>2026-12-01T10:16:00</received><body>2 Stk. Art. 4711</body></mail>")
 
-        File.AppendAllText("/tmp/wr/dbg.txt", "vor Start: " & Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & " " & AppDomain.CurrentDomain.FriendlyName & vbLf)
         Session = OutlookSession.Start(GetType(ThisAddIn).Assembly.Location, store)
         ' Der Start-Timer setzt refreshFromTimer und ruft Invalidate; der Host fragt dann getVisible
         ' der Tabs ab, und erst das initialisiert DRARODORGlob.
-        File.AppendAllText("/tmp/wr/dbg.txt", "nach Start: " & DRARODORGlob.AddInData.AppDataPath & " " & Environment.GetEnvironmentVariable("XDG_CONFIG_HOME") & vbLf)
         AddHandler Session.RibbonUI.Invalidated, AddressOf RibbonInvalidated
-        Dim until = Date.Now.AddSeconds(60)
+        WaitForInitialization()
+    End Sub
+
+    ''' <summary>
+    ''' Eigene Methode: Mono führt den Typinitialisierer von DRARODORGlobalsHelper schon beim
+    ''' Übersetzen einer Methode aus, die DRARODORGlob nennt, und der Konstruktor muss vorher
+    ''' XDG_CONFIG_HOME setzen.
+    ''' </summary>
+    Private Shared Sub WaitForInitialization()
+        Dim until = Date.Now.AddSeconds(90)
         Do Until DRARODORGlob.IsInitalized OrElse Date.Now > until
             Threading.Thread.Sleep(100)
         Loop

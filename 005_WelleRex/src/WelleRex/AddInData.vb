@@ -296,7 +296,6 @@ Public Class AddInData
         ' steps after the block still run.
         Try
             'Anwendungsdaten-Verzeichnis lesen:
-            IO.File.AppendAllText("/tmp/wr/dbg.txt", "AddInData: " & Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & " XDG=" & Environment.GetEnvironmentVariable("XDG_CONFIG_HOME") & " " & Environment.StackTrace & vbLf)
             _AppDataPath = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
             ' Same trailing backslash removal as for the program folder, so the fixed subpath is
             ' appended with a single separator.
