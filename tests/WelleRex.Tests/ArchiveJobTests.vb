@@ -14,10 +14,13 @@ Public Class ArchiveJobTests
 
     Public Sub New(fixture As AddInFixture)
         m_fixture = fixture
+        ' Fände der Stand-in mehrere Adressen, bräche er ab, statt auf eine Auswahl zu warten.
+        Environment.SetEnvironmentVariable("DRARODOR_STANDIN_NOUI", "1")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         DRARODORGlob.AddInData.ArchivFromOutlook = False
+        Environment.SetEnvironmentVariable("DRARODOR_STANDIN_NOUI", Nothing)
     End Sub
 
 #Region "Helpers"
@@ -106,13 +109,13 @@ Public Class ArchiveJobTests
         Assert.Contains(MailsIn(m_fixture, "Deleted Items"), Function(m) m.Subject = "Bestellung Fräser 4711")
 
         ' Kontextmenü mit zwei Mails: Kunde gefunden und unbekannter Absender.
-        Dim first = ReceivedMail(m_fixture, "Lieferung Holz", "holzmann@postfach-mail.test")
+        Dim first = ReceivedMail(m_fixture, "Lieferung Stahl", "j.petersen@stahlhandel-nord.test")
         Dim second = ReceivedMail(m_fixture, "Werbung Kalender", "werbung@unbekannt.test")
         m_fixture.Session.Select(first, second)
         m_fixture.Session.Click("MICDoArchiveMulti")
         Assert.Contains(archived, first.Categories)
         Assert.Contains(DRARODORGlob.GetResourceString("ui.email.category.ignored"), second.Categories)
-        Assert.NotEmpty(ArchivedFiles(m_fixture, "Lieferung Holz"))
+        Assert.NotEmpty(ArchivedFiles(m_fixture, "Lieferung Stahl"))
         Assert.Empty(ArchivedFiles(m_fixture, "Werbung Kalender"))
     End Sub
 

@@ -14,11 +14,13 @@ Public Class ArchiveRuleTests
 
     Public Sub New(fixture As AddInFixture)
         m_fixture = fixture
+        Environment.SetEnvironmentVariable("DRARODOR_STANDIN_NOUI", "1")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         DRARODORGlob.AddInData.ArchivFromOutlook = False
         Environment.SetEnvironmentVariable("DRARODOR_STANDIN_CHOICE", Nothing)
+        Environment.SetEnvironmentVariable("DRARODOR_STANDIN_NOUI", Nothing)
     End Sub
 
     <Fact>

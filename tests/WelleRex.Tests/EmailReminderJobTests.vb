@@ -90,6 +90,17 @@ Public Class EmailReminderJobTests
         Next
         Return result
     End Function
+    ''' <summary>
+    ''' Lässt die Nachrichtenschleife laufen, bis condition gilt (Hintergrundarbeit der Übersicht).
+    ''' </summary>
+    Private Shared Sub PumpUntil(condition As Func(Of Boolean))
+        Dim timeout As Date = Date.Now.AddSeconds(20)
+        Do Until condition() OrElse Date.Now > timeout
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Assert.True(condition())
+    End Sub
 #End Region
 
     <Fact>
@@ -174,7 +185,8 @@ Public Class EmailReminderJobTests
         mail = FolderMails(Outlook.OlDefaultFolders.olFolderInbox).Single
 
         WhenShown(Of VelteRix.FrmEmailReminderOverview)(Sub(form)
-                                                            Controls(Of DRARODORDevExImageListBox)(form).First.SelectedIndex = 0
+                                                            ' Die Übersicht ist die Liste mit dem einen Reminder; die Vorschau ist noch leer.
+                                                            Controls(Of DRARODORDevExImageListBox)(form).Single(Function(l) l.ItemCount = 1).SelectedIndex = 0
                                                             Controls(Of DRARODORDevExButton)(form).Single(Function(b) b.Text = "FrmEmailReminderOverview_ButtonTake").PerformClick()
                                                         End Sub)
         Call New COAUserElements().MICEmailReminderAdd_OnClick(New HostRibbonControl("MICEmailReminderAdd", Selected(mail), Nothing))
@@ -182,6 +194,40 @@ Public Class EmailReminderJobTests
         Dim reminder = Reminders().Single
         Assert.Equal("Nachtrag zu Projekt A", reminder.Settings.AdditionalFiles.Single.FileDataEmail.Subject)
         Assert.Equal(2, m_handling.GetAllAttachments(reminder).Count)
+    End Sub
+
+    <Fact>
+    Public Sub Overview_FiltersPreviewChangeAndDelete()
+        AddReminder("Eigener Reminder", "ich@firma.de", "chef@firma.de", Date.Now.AddDays(1), Nothing)
+        AddReminder("Fremder Reminder", "fremd@firma.de", "chef@firma.de", Date.Now.AddDays(2), Nothing)
+
+        Call New COAUserElements().MICEmailReminderOverview_OnClick(New HostRibbonControl("MICEmailReminderOverview", Nothing, Nothing))
+        Dim form = Application.OpenForms.OfType(Of VelteRix.FrmEmailReminderOverview).Single
+        Try
+            ' Vorgabe des Absenderfilters: nur eigene Adressen.
+            Dim lists = Controls(Of DRARODORDevExImageListBox)(form)
+            Dim overview = lists.Single(Function(l) l.ItemCount = 1)
+            Dim preview = lists.Single(Function(l) l IsNot overview)
+            overview.SelectedIndex = 0
+            preview.SelectedIndex = 0
+            Assert.Contains("Text zu Eigener Reminder", Controls(Of TextBox)(form).Single(Function(t) t.ReadOnly AndAlso t.Multiline).Text)
+
+            WhenShown(Of VelteRix.FrmEmailReminderSettings)(Sub(settingsForm)
+                                                                Controls(Of DRARODORDevExMemoEdit)(settingsForm).Single.Text = "Geändert"
+                                                                CType(settingsForm.AcceptButton, Button).PerformClick()
+                                                            End Sub)
+            Controls(Of DRARODORDevExButton)(form).Single(Function(b) b.Text = "FrmEmailReminderOverview_ButtonChange").PerformClick()
+            PumpUntil(Function() Reminders().Single(Function(r) r.Settings.EmailSubject = "Eigener Reminder").Settings.Remarks = "Geändert")
+
+            PumpUntil(Function() overview.ItemCount = 1)
+            overview.SelectedIndex = 0
+            WhenShown(Of Form)(Sub(box) box.Controls.OfType(Of Button).Single(Function(b) b.DialogResult = DialogResult.Yes).PerformClick())
+            Controls(Of DRARODORDevExButton)(form).Single(Function(b) b.Text = "FrmEmailReminderOverview_ButtonDelete").PerformClick()
+            PumpUntil(Function() Reminders().Count = 1)
+            Assert.Equal("Fremder Reminder", Reminders().Single.Settings.EmailSubject)
+        Finally
+            form.Close()
+        End Try
     End Sub
 
 End Class

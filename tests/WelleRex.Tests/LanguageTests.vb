@@ -20,6 +20,8 @@ Public Class LanguageTests
 
     Public Sub New(fixture As AddInFixture)
         m_translation = fixture.Translation
+        ' Kein Aufruf des Übersetzungsdienstes außerhalb dieses Rechners.
+        Assert.Equal(m_translation.BaseUrl, DRARODORGlob.LanguageResourceHandling.TranslationBaseUrl)
         If s_languageFile Is Nothing Then
             m_translation.AddTerm("en", "Aktionen", "Actions")
             m_translation.AddTerm("en", "Einstellungen", "Settings")

@@ -37,6 +37,7 @@ Public Class COASendArchiveFolders
     Dim retVal As Boolean = False
 
     DRARODORGlob.WriteLog("COASendArchiveFolders.ArchiveEmails Start ", 20001)
+    emailsLeftCount = 0
     ' Both checks are always evaluated, which is harmless because they only test for Nothing.
     If m_DefaultFolder IsNot Nothing And m_ArchiveFolder IsNot Nothing Then
       DRARODORGlob.WriteLog("COASendArchiveFolders.ArchiveEmails Ordner vorhanden ", 20002)
@@ -66,7 +67,7 @@ Public Class COASendArchiveFolders
             Dim flagId As Boolean = False
             Dim ignoredId As Boolean = False
             ' Only saved items are handled. Unsaved ones stay in the holding folder and are
-            ' skipped.
+            ' counted in emailsLeftCount, so the timer runs again.
             If act_email.Saved Then
               DRARODORGlob.WriteLog(String.Format("COASendArchiveFolders.ArchiveEmails gespeichert"), 20004)
               ' Only the marker names are checked here. Their values are read later from
@@ -227,6 +228,8 @@ Public Class COASendArchiveFolders
                   DRARODORGlob.WriteLog("COASendArchiveFolders.ArchiveEmails Fehler beim Verschieben einer E-Mail: " + ex.Message, 20017)
                 End Try
               End If
+            Else
+              emailsLeftCount += 1
             End If
           End If
         End If
