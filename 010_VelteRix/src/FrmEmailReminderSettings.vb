@@ -150,7 +150,7 @@ Public Class FrmEmailReminderSettings
         End If
         m_cbSender = New DRARODORDevExComboBoxList(senders, m_fontSettings)
         AddField(m_cbSender, row, 1, 3)
-        m_cbSender.SelectedIndex = Math.Max(0, senders.FindIndex(Function(x) CStr(x).Equals(settingsSet.SenderEmailAddress, StringComparison.OrdinalIgnoreCase)))
+        If senders.Count > 0 Then m_cbSender.SelectedIndex = Math.Max(0, senders.FindIndex(Function(x) CStr(x).Equals(settingsSet.SenderEmailAddress, StringComparison.OrdinalIgnoreCase)))
         row += 1
 
         AddHeader(EmailReminderLanguageResource.FrmEmailReminderSettings_RecipientHeader, row)
@@ -452,7 +452,7 @@ Public Class FrmEmailReminderSettings
         End If
 
         ' Das erste Datum bleibt beim Ändern erhalten; das bearbeitete Datum ist das nächste.
-        m_resultValue = New EmailReminderSettings(SelectedValue(m_cbType), CStr(m_cbSender.SelectedItem), recipient, reminderDate, If(m_meRemarks.Text, ""))
+        m_resultValue = New EmailReminderSettings(SelectedValue(m_cbType), If(CStr(m_cbSender.SelectedItem), ""), recipient, reminderDate, If(m_meRemarks.Text, ""))
         If m_originalSettings.FirstReminderDate IsNot Nothing AndAlso m_originalSettings.FirstReminderDate.ReminderDate < reminderDate Then
             m_resultValue.FirstReminderDate = New EmailReminderDate(m_originalSettings.FirstReminderDate.ReminderDate)
         End If

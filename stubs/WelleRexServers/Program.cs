@@ -8,12 +8,12 @@ namespace WelleRexServers
     public static class Program
     {
         /// <summary>
-        /// WelleRexServers.exe [--data=&lt;folder&gt;] [--pm-port=N] [--translate-port=N] [--crm-user=name]
+        /// WelleRexServers.exe [--data=&lt;folder&gt; (default StandInData beside the exe)] [--pm-port=N] [--translate-port=N] [--crm-user=name]
         /// Port 0 (default) picks a free port; the chosen addresses are printed.
         /// </summary>
         public static int Main(string[] args)
         {
-            string data = Path.Combine(Environment.CurrentDirectory, "WelleRexServersData"), crmUser = null;
+            string data = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "StandInData"), crmUser = null;
             int pmPort = 0, trPort = 0;
             foreach (var a in args)
             {

@@ -43,6 +43,27 @@ Public Class ArchiveRuleTests
     End Sub
 
     <Fact>
+    Public Sub ArchiveOnSend_Result1MarksIgnored_3CancelsSend_18ArchivesAndFlags()
+        DRARODORGlob.AddInData.ArchivFromOutlook = True
+        Environment.SetEnvironmentVariable("DRARODOR_STANDIN_CHOICE", "-1")
+        Dim sent As New List(Of Outlook.MailItem)
+        For Each c In {("Senden 1", "jemand@unbekannt.test"), ("Senden 3", "info@muster-maschinenbau.test; info@korn-soehne.test"), ("Senden 18", "maria.korn@korn-soehne.test")}
+            Dim mail = ArchiveJobTests.NewMail(m_fixture, c.Item1, c.Item2)
+            ArchiveJobTests.WhenShown(Of FrmAskArchiv)(Sub(f) f.PbYes.PerformClick())
+            mail.Send()
+            sent.Add(mail)
+        Next
+        Assert.NotNull(sent(0).UserProperties.Find("DRARODORMustSetIgnoredId"))
+        Assert.False(sent(1).Sent)
+        Assert.NotNull(sent(2).UserProperties.Find("DRARODORMustArchiveId"))
+
+        Assert.True(ArchiveJobTests.WaitFor(Function() ArchiveJobTests.MailsIn(m_fixture, "Sent Items").Where(Function(m) m.Subject.StartsWith("Senden ")).Count() = 2, 20))
+        Assert.Equal(DRARODORGlob.GetResourceString("ui.email.category.ignored"), sent(0).Categories.Trim(";"c))
+        Assert.Equal("Follow up", sent(2).FlagRequest)
+        Assert.NotEmpty(ArchiveJobTests.ArchivedFiles(m_fixture, "Senden 18"))
+    End Sub
+
+    <Fact>
     Public Sub ArchiveOnSend_SentCopyNotSavedYet_IsArchivedByALaterTimerRun()
         DRARODORGlob.AddInData.ArchivFromOutlook = True
         Dim mail = ArchiveJobTests.NewMail(m_fixture, "Nachfrage Lieferzeit", "t.berger@muster-maschinenbau.test")

@@ -26,12 +26,13 @@ Public Class CrmPipeTests
             m_fixture.Session.Click("MICCrmByMailAddress")
             Assert.Equal({"Anna Berg", "Otto Lang"}, crm.OpenedContacts.Select(Function(c) c.Name))
 
+            Dim showOnOpen = DRARODORGlob.AddInData.CrmShowOnOpenEmail
             DRARODORGlob.AddInData.CrmShowOnOpenEmail = True
             Try
                 Dim inspector = m_fixture.Session.Open(ArchiveJobTests.ReceivedMail(m_fixture, "Rechnung 17", "anna.berg@kunde.test"))
                 inspector.Close(Outlook.OlInspectorClose.olDiscard)
             Finally
-                DRARODORGlob.AddInData.CrmShowOnOpenEmail = False
+                DRARODORGlob.AddInData.CrmShowOnOpenEmail = showOnOpen
             End Try
             Assert.Equal(3, crm.OpenedContacts.Count)
 

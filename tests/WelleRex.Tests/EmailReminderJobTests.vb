@@ -68,12 +68,12 @@ Public Class EmailReminderJobTests
     End Function
 
     ''' <summary>
-    ''' Führt action aus, sobald ein Formular vom Typ T sichtbar ist (für modale Dialoge).
+    ''' Führt action aus, sobald ein Formular vom Typ T (außer except) sichtbar ist (für modale Dialoge).
     ''' </summary>
-    Private Shared Sub WhenShown(Of T As Form)(action As Action(Of T))
+    Private Shared Sub WhenShown(Of T As Form)(action As Action(Of T), Optional except As Form = Nothing)
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
-                                   Dim form = Application.OpenForms.OfType(Of T).FirstOrDefault
+                                   Dim form = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f IsNot except)
                                    If form IsNot Nothing AndAlso form.Visible Then
                                        timer.Stop()
                                        action(form)
@@ -208,6 +208,7 @@ Public Class EmailReminderJobTests
             Dim lists = Controls(Of DRARODORDevExImageListBox)(form)
             Dim overview = lists.Single(Function(l) l.ItemCount = 1)
             Dim preview = lists.Single(Function(l) l IsNot overview)
+            Dim progress = Controls(Of DRARODORDevProgressPanel)(form).Single
             overview.SelectedIndex = 0
             preview.SelectedIndex = 0
             Assert.Contains("Text zu Eigener Reminder", Controls(Of TextBox)(form).Single(Function(t) t.ReadOnly AndAlso t.Multiline).Text)
@@ -217,13 +218,15 @@ Public Class EmailReminderJobTests
                                                                 CType(settingsForm.AcceptButton, Button).PerformClick()
                                                             End Sub)
             Controls(Of DRARODORDevExButton)(form).Single(Function(b) b.Text = "FrmEmailReminderOverview_ButtonChange").PerformClick()
-            PumpUntil(Function() Reminders().Single(Function(r) r.Settings.EmailSubject = "Eigener Reminder").Settings.Remarks = "Geändert")
+            ' Speichern und Neuladen laufen im Hintergrund, solange der Fortschritt sichtbar ist.
+            PumpUntil(Function() Not progress.Visible)
+            Assert.Equal("Geändert", Reminders().Single(Function(r) r.Settings.EmailSubject = "Eigener Reminder").Settings.Remarks)
 
-            PumpUntil(Function() overview.ItemCount = 1)
             overview.SelectedIndex = 0
-            WhenShown(Of Form)(Sub(box) box.Controls.OfType(Of Button).Single(Function(b) b.DialogResult = DialogResult.Yes).PerformClick())
+            ' Die Rückfrage (Ja/Nein) mit Ja bestätigen: Ja ist der erste Knopf.
+            WhenShown(Of Form)(Sub(box) box.Controls.OfType(Of Button).First.PerformClick(), form)
             Controls(Of DRARODORDevExButton)(form).Single(Function(b) b.Text = "FrmEmailReminderOverview_ButtonDelete").PerformClick()
-            PumpUntil(Function() Reminders().Count = 1)
+            PumpUntil(Function() Not progress.Visible)
             Assert.Equal("Fremder Reminder", Reminders().Single.Settings.EmailSubject)
         Finally
             form.Close()

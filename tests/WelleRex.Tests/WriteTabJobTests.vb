@@ -11,7 +11,7 @@ Imports Word = Microsoft.Office.Interop.Word
 ''' StandInData/Stammdaten.xml des Stand-ins.
 ''' </summary>
 <Collection("DRARODORGlob")>
-Public Class WriteTabJobTests
+Partial Public Class WriteTabJobTests
     Implements IDisposable
 
     Private ReadOnly m_fixture As AddInFixture
@@ -26,6 +26,7 @@ Public Class WriteTabJobTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        DRARODORGlob.AddInData.ArchivFromOutlook = False
         Environment.SetEnvironmentVariable("DRARODOR_STANDIN_CHOICE", Nothing)
         Environment.SetEnvironmentVariable("DRARODOR_STANDIN_NOUI", Nothing)
         For Each insp As Outlook.Inspector In m_session.Application.Inspectors
@@ -84,9 +85,11 @@ Public Class WriteTabJobTests
         Return True
     End Function
 
+    ' Gesendete Elemente samt Unterordnern (die Archivierung beim Senden legt dort ab).
     Private Function SentMails(subjectPart As String) As List(Of Outlook.MailItem)
-        Return m_session.Application.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderSentMail).Items.
-            Cast(Of Outlook.MailItem).Where(Function(m) m.Subject.Contains(subjectPart)).ToList()
+        Dim sent = m_session.Application.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderSentMail)
+        Return sent.Items.Cast(Of Outlook.MailItem).Concat(sent.Folders.Cast(Of Outlook.MAPIFolder).SelectMany(Function(f) f.Items.Cast(Of Outlook.MailItem))).
+            Where(Function(m) m.Subject.Contains(subjectPart)).ToList()
     End Function
 
     Private Shared Function Address(mail As Outlook.MailItem) As String
@@ -104,6 +107,7 @@ Public Class WriteTabJobTests
     Private Class Dialogs
         Private ReadOnly m_steps As New Queue(Of (Match As Func(Of Form, Boolean), Act As Action(Of Form)))
         Private ReadOnly m_done As New List(Of Form)
+        Private m_until As Date
         Public ReadOnly Seen As New List(Of String)
 
         Public Function Answer(Of T As Form)(act As Action(Of T)) As Dialogs
@@ -129,6 +133,7 @@ Public Class WriteTabJobTests
         End Function
 
         Public Sub Run(job As Action)
+            m_until = Date.Now.AddSeconds(60)
             Dim timer As New Timer With {.Interval = 100}
             AddHandler timer.Tick, AddressOf Tick
             timer.Start()
@@ -142,15 +147,25 @@ Public Class WriteTabJobTests
 
         Private Sub Tick(sender As Object, e As EventArgs)
             Dim open = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso Not m_done.Contains(f)).ToList()
+            If Date.Now > m_until Then
+                ' Ein Dialog blieb stehen: schließen, damit der Test scheitert statt zu hängen.
+                For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible).ToList()
+                    Seen.Add("Zeitüberschreitung: " & f.Text)
+                    f.Close()
+                Next
+                Return
+            End If
             Dim form = If(m_steps.Count = 0, Nothing, open.FirstOrDefault(m_steps.Peek().Match))
+            ' Die Antwort läuft nach dem Tick: öffnet sie selbst einen Dialog, tickt der Timer weiter.
             If form IsNot Nothing Then
                 m_done.Add(form)
-                m_steps.Dequeue().Act(form)
+                Dim act = m_steps.Dequeue().Act
+                form.BeginInvoke(Sub() act(form))
             ElseIf open.Any(AddressOf IsMessage) Then
                 form = open.First(AddressOf IsMessage)
                 m_done.Add(form)
                 Seen.Add("Unerwartet: " & Text(form))
-                Press(form, All(form).OfType(Of Button).First().Text)
+                form.BeginInvoke(Sub() Press(form, All(form).OfType(Of Button).First().Text))
             End If
         End Sub
 
@@ -176,8 +191,10 @@ Public Class WriteTabJobTests
 #End Region
 
     <Fact>
-    Public Sub Inquiry_SelectSuppliersThenSend_OneMailPerRecipientWithSalutation()
-        ' Ein Ansprechpartner (Anrede des Ansprechpartners) und ein Lieferant ohne Ansprechpartner.
+    Public Sub Inquiry_SelectSuppliersThenSend_OneMailPerRecipientWithSalutation_ArchivedAsMultiSend()
+        ' Ein Ansprechpartner (Anrede des Ansprechpartners) und ein Lieferant ohne Ansprechpartner;
+        ' Archivierung beim Senden: nur die erste Mail fragt, die zweite übernimmt die Antworten.
+        DRARODORGlob.AddInData.ArchivFromOutlook = True
         Environment.SetEnvironmentVariable("DRARODOR_STANDIN_CHOICE", "Jens Petersen;Farbenwerk Süd GmbH")
         Dim insp = NewMail("Anfrage Flanschlager 55 mm", "<html><body><p>bitte senden Sie uns ein Angebot.</p></body></html>")
         Click("COIWriteButtonInquirySelectSupplier", insp)
@@ -187,11 +204,14 @@ Public Class WriteTabJobTests
         Dim dialogs = New Dialogs().Answer(Of FrmEmailRecipients)(Sub(f)
                                                                        listed = Cells(f.DgRecipients, 2)
                                                                        f.CmdOk.PerformClick()
-                                                                   End Sub).Message("OK")
+                                                                   End Sub).
+            Answer(Of FrmAskArchiv)(Sub(f) f.PbYes.PerformClick()).Message("Yes").Message("Yes").Message("OK")
         dialogs.Run(Sub() Click("COIWriteButtonInquirySend", insp))
 
         Assert.Equal({"j.petersen@stahlhandel-nord.test", "info@farbenwerk-sued.test"}, listed)
-        Assert.Equal({DRARODORGlob.GetResourceString("ui.frmRecipients.emailsAreSent")}, dialogs.Seen)
+        Assert.Equal({"ui.multiEmail.askAutoArchiv", "ui.multiEmail.askCreateUserTask", "ui.frmRecipients.emailsAreSent"}.Select(AddressOf DRARODORGlob.GetResourceString), dialogs.Seen)
+        Assert.Contains(NewLogLines(), Function(l) l.Contains("""Anfrage Flanschlager 55 mm"": Lieferant 70001 Stahlhandel Nord GmbH vorgemerkt"))
+        Assert.Contains(NewLogLines(), Function(l) l.Contains("""Anfrage Flanschlager 55 mm"": Lieferant 70003 Farbenwerk Süd GmbH vorgemerkt"))
         Dim sent = SentMails("Anfrage Flanschlager 55 mm").ToDictionary(AddressOf Address)
         Assert.Equal(2, sent.Count)
         Assert.Matches("<body><p>Sehr geehrter Herr Petersen,?<br><br>bitte senden Sie uns ein Angebot\.", sent("j.petersen@stahlhandel-nord.test").HTMLBody)
@@ -251,17 +271,17 @@ Public Class WriteTabJobTests
 
     <Fact>
     Public Sub InsertSalutation_ButtonAsksErpForRecipient_PromptOnOpeningMailWithSalutations()
-        Dim insp = NewMail("Ihre Bestellung", "vielen Dank.", "t.berger@muster-maschinenbau.test")
+        Dim insp = NewMail("Ihre Bestellung", vbLf & "vielen Dank.", "t.berger@muster-maschinenbau.test")
         Dim doc = CType(insp.WordEditor, Word.Document)
         doc.Selection.End = 0
         Dim offered As List(Of String) = Nothing
         Call New Dialogs().Answer(Of FrmAskSalutation)(Sub(f)
                                                            offered = Cells(f.DgSalutations, 0)
-                                                           f.DgSalutations.Rows(1).Selected = True
+                                                           f.DgSalutations.CurrentCell = f.DgSalutations.Rows(1).Cells(0)
                                                            f.CmdOk.PerformClick()
                                                        End Sub).Run(Sub() Click("COIWriteButtonInsertSalutation", insp))
         Assert.Equal({"Sehr geehrter Herr Berger", "Sehr geehrte Damen und Herren"}, offered)
-        Assert.Equal("Sehr geehrte Damen und Herrenvielen Dank.", CType(insp.CurrentItem, Outlook.MailItem).Body)
+        Assert.Equal("Sehr geehrte Damen und Herren" & vbCrLf & "vielen Dank.", CType(insp.CurrentItem, Outlook.MailItem).Body)
 
         ' Eine Mail aus dem ERP trägt ihre Anreden als Eigenschaft; beim Öffnen wird gefragt.
         Dim mail = CType(m_session.Application.CreateItem(Outlook.OlItemType.olMailItem), Outlook.MailItem)
