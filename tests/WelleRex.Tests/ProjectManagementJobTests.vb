@@ -44,37 +44,71 @@ Public Class ProjectManagementJobTests
     End Sub
 
     Private Shared Function Member(Of T)(form As Form, name As String) As T
-        Return CType(form.GetType().GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), T)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        ' WithEvents-Felder sind Eigenschaften, die übrigen Felder.
+        Dim prop = form.GetType().GetProperty(name, flags)
+        Return CType(If(prop IsNot Nothing, prop.GetValue(form), form.GetType().GetField(name, flags).GetValue(form)), T)
     End Function
 
     Private Shared Function Values(list As ImageListBoxControl) As List(Of Object)
         Return CType(list, ListBox).Items.Cast(Of Controls.ListBoxItem)().Select(Function(i) i.Value).ToList()
     End Function
 
-    <Fact>
-    Public Sub ByMask_ListsGroups_FiltersTasksByGroup_UploadsMailToSelectedTask()
-        Dim mail = ArchiveJobTests.ReceivedMail(m_fixture, "Anfrage Rohre", "einkauf@kunde.test")
-        Dim groups As New List(Of String), tasksOfWarten As New List(Of String), resultShown As Boolean
+    ''' <summary>
+    ''' Klickt "per Maske" für eine neue Mail; choose wählt in der Maske aus, sobald die Gruppen
+    ''' geladen sind, und gibt den Knopf zurück, der die Mail verknüpft. True, wenn das Ergebnis kam.
+    ''' </summary>
+    Private Function ConnectByMask(subject As String, choose As Func(Of Form, ImageListBoxControl, ImageListBoxControl, String)) As Boolean
+        ArchiveJobTests.ReceivedMail(m_fixture, subject, "einkauf@kunde.test")
+        Dim resultShown As Boolean
         ArchiveJobTests.WhenShown(Of FrmConnectToProjectManagement)(
             Sub(form)
                 Dim groupList = Member(Of ImageListBoxControl)(form, "m_listBoxProjectManagementRowGroup")
-                Dim rowList = Member(Of ImageListBoxControl)(form, "m_listBoxProjectManagementRow")
                 ArchiveJobTests.WaitFor(Function() groupList.ItemCount = 2, 20)
+                Member(Of SimpleButton)(form, choose(form, groupList, Member(Of ImageListBoxControl)(form, "m_listBoxProjectManagementRow"))).PerformClick()
+                resultShown = ArchiveJobTests.WaitFor(Function() form.GetType().GetField("m_labelResult", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form).Visible, 20)
+            End Sub)
+        m_fixture.Session.Click("MICEmailToProjectManagementByMask")
+        Return resultShown
+    End Function
+
+    <Fact>
+    Public Sub ByMask_ListsGroups_FiltersTasksByGroup_UploadsMailToSelectedOrNewTask()
+        Dim groups As New List(Of String), tasksOfWarten As New List(Of String)
+        Assert.True(ConnectByMask("Anfrage Rohre",
+            Function(form, groupList, rowList)
                 groups.AddRange(Values(groupList).Cast(Of ProjectManagementRowGroupModel).Select(Function(g) $"{g.Title} {g.RowCount}"))
                 groupList.SelectedIndex = 1
                 tasksOfWarten.AddRange(Values(rowList).Cast(Of ProjectManagementRow).Select(Function(r) r.Subject))
                 rowList.SelectedIndex = 0
-                Member(Of SimpleButton)(form, "m_buttonConnectToSelectedProjectManagementRow").PerformClick()
-                resultShown = ArchiveJobTests.WaitFor(Function() form.GetType().GetField("m_labelResult", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form).Visible, 20)
-            End Sub)
-
-        m_fixture.Session.Click("MICEmailToProjectManagementByMask")
-
+                Return "m_buttonConnectToSelectedProjectManagementRow"
+            End Function))
         Assert.Equal({"Offen 1", "Warten 2"}, groups)
         Assert.Equal({"Rückruf Huber", "Muster Schulz"}, tasksOfWarten)
-        Assert.True(resultShown)
         Assert.True(File.Exists(Path.Combine(s_server.AttachmentFolder(2), "Anfrage Rohre.msg")))
+
+        Assert.True(ConnectByMask("Anfrage Flansche",
+            Function(form, groupList, rowList)
+                groupList.SelectedIndex = 0
+                ArchiveJobTests.WhenShown(Of FrmProjectManagementNewRow)(
+                    Sub(newRow)
+                        Dim subjectEdit = Member(Of TextEdit)(newRow, "m_editRowAddRow")
+                        ' Erst nach dem Lesen der Benutzer nimmt die Maske den Betreff an.
+                        ArchiveJobTests.WaitFor(Function() Not Member(Of ComponentModel.BackgroundWorker)(newRow, "m_bgw").IsBusy, 20)
+                        subjectEdit.Text = "Flansche DN50"
+                        Member(Of SimpleButton)(newRow, "m_buttonAdd").PerformClick()
+                    End Sub)
+                Return "m_buttonConnectToNewProjectManagementRow"
+            End Function))
+        Dim created = s_server.State.Rows.Last()
+        Assert.Equal({"offen", "Flansche DN50"}, {created.Values("groupId"), created.Values("subject")})
+        Assert.Equal({"Anfrage Flansche.msg"}, created.Attachments)
         Assert.Empty(Directory.GetFiles(Path.Combine(m_fixture.DrarodorFolder, "Temp", "WelleRexEmails"), "*.msg"))
+
+        ' Die Einstellungen stehen in WelleRex.xml.
+        DRARODORGlob.CreateConfigFile()
+        Dim settings = XDocument.Load(m_fixture.ConfigFile).Root.Element("project_management")
+        Assert.Equal({"True", s_server.BaseUrl, "mmuster"}, {settings.@available, settings.@url, settings.@user})
     End Sub
 
     <Fact>

@@ -2,7 +2,8 @@ Imports System.IO
 Imports WelleRexServers
 
 ''' <summary>
-''' ProjectManagamentDataHandler gegen den Stand-in der Projektmanagement-API auf 127.0.0.1.
+''' Regeln von ProjectManagamentDataHandler gegen den Stand-in der Projektmanagement-API auf 127.0.0.1
+''' (der Ablauf über die Maske steht in ProjectManagementJobTests).
 ''' </summary>
 <Collection("DRARODORGlob")>
 Public Class ProjectManagementTests
@@ -26,35 +27,11 @@ Public Class ProjectManagementTests
     End Function
 
     <Fact>
-    Public Sub LogsIn_ListsGroupsAndRows_CreatesRow_UploadsMail()
-        Dim pm = Handler()
-
-        Dim groups = pm.ReadRowGroups()
-        Assert.True(groups.success, groups.errorMsg)
-        Assert.Equal({"erledigt", "offen"}, groups.rowGroups.Select(Function(g) g.Name))
-        Assert.Equal(1, groups.rowGroups.Last().RowCount)
-
-        Dim rows = pm.ReadRows()
-        Assert.True(rows.success, rows.errorMsg)
-        Assert.Equal("Angebot Meier", rows.rows.Single().Subject)
-
-        Dim created = pm.CreateNewRow(New ProjectManagementRow With {.GroupId = "offen", .Subject = "Reklamation Huber", .User = "MM"})
-        Assert.True(created.success, created.errorMsg)
-        Assert.Equal(2, created.newRow.id)
-
-        Dim mailFile = Path.Combine(m_folder, "EMail_1.msg")
-        File.WriteAllBytes(mailFile, {1, 2, 3, 250})
-        Dim upload = pm.ConnectEmailToRow(created.newRow.id, mailFile, "Reklamation Huber")
-        Assert.True(upload.success, upload.errorMsg)
-        Assert.False(File.Exists(mailFile))
-        Assert.Equal(New Byte() {1, 2, 3, 250}, File.ReadAllBytes(Path.Combine(m_server.AttachmentFolder(2), "Reklamation Huber.msg")))
-    End Sub
-
-    <Fact>
     Public Sub ExpiredToken_ReadsAgainAfterOneNewLogin()
         m_server.TokenLifetime = TimeSpan.FromMilliseconds(300)
         Dim pm = Handler()
-        Assert.True(pm.ReadRowGroups().success)
+        ' Gruppen nach Index sortiert.
+        Assert.Equal({"erledigt", "offen"}, pm.ReadRowGroups().rowGroups.Select(Function(g) g.Name))
         Threading.Thread.Sleep(500)
 
         Dim rows = pm.ReadRows()

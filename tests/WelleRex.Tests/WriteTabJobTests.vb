@@ -218,6 +218,9 @@ Partial Public Class WriteTabJobTests
         Assert.Matches("<body><p>Sehr geehrte Damen und Herren,?<br><br>bitte senden", sent("info@farbenwerk-sued.test").HTMLBody)
         Assert.True(insp.IsClosed)
         Assert.False(DRARODORGlob.ArchivHandlingData.MultiSendOn)
+        ' m_ArchiveTimer archiviert die Dateien nach und legt beide Mails zurück nach "Gesendete Elemente".
+        Assert.True(WaitFor(Function() SentMails("Anfrage Flanschlager 55 mm").All(Function(m) CType(m.Parent, Outlook.MAPIFolder).Name = "Sent Items")))
+        Assert.Equal(2, NewLogLines().Where(Function(l) l.Contains("""Anfrage Flanschlager 55 mm"": Lieferant") AndAlso l.Contains(" archiviert")).Count)
     End Sub
 
     <Theory>
