@@ -171,6 +171,7 @@ Public Class ArchiveJobTests
         Assert.DoesNotContain(MailsIn(m_fixture, "Sent Items"), Function(m) m.Subject = "Entwurf Preisliste")
         ' Die Mail bleibt als archivierbar markiert, der nächste Versuch fragt wieder.
         Assert.NotNull(mail.UserProperties.Find("DRARODORArchivable" & DRARODORGlob.AddInData.InstanceNameProperty))
+        mail.Close(Outlook.OlInspectorClose.olDiscard)
     End Sub
 
     <Fact>

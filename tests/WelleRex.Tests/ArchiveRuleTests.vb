@@ -55,6 +55,7 @@ Public Class ArchiveRuleTests
         Next
         Assert.NotNull(sent(0).UserProperties.Find("DRARODORMustSetIgnoredId"))
         Assert.False(sent(1).Sent)
+        sent(1).Close(Outlook.OlInspectorClose.olDiscard)
         Assert.NotNull(sent(2).UserProperties.Find("DRARODORMustArchiveId"))
 
         Assert.True(ArchiveJobTests.WaitFor(Function() ArchiveJobTests.MailsIn(m_fixture, "Sent Items").Where(Function(m) m.Subject.StartsWith("Senden ")).Count() = 2, 20))
