@@ -70,6 +70,8 @@ namespace DRARODOR.StandIn
         public List<Order> Orders = new List<Order>();
         public Dictionary<string, string> Articles = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
         public List<Letter> Letters = new List<Letter>();
+        /// <summary>The DRARODOR users (Benutzer: Kuerzel, Name, Email); the code is kept in Contact.Function.</summary>
+        public List<Contact> Users = new List<Contact>();
 
         public IEnumerable<Partner> Customers => Partners.Where(p => !p.IsSupplier);
         public IEnumerable<Partner> Suppliers => Partners.Where(p => p.IsSupplier);
@@ -106,6 +108,8 @@ namespace DRARODOR.StandIn
                     partner.Contacts.Add(new Contact { Name = A(c, "Name"), Salutation = A(c, "Anrede"), Email = A(c, "Email"), Function = A(c, "Funktion") });
                 data.Partners.Add(partner);
             }
+            foreach (XElement u in root.Elements("Benutzer"))
+                data.Users.Add(new Contact { Function = A(u, "Kuerzel"), Name = A(u, "Name"), Email = A(u, "Email") });
             foreach (XElement a in root.Elements("Artikel"))
                 data.Articles[A(a, "Nr")] = A(a, "Bezeichnung");
             foreach (XElement o in root.Elements("Auftrag"))

@@ -51,6 +51,7 @@ namespace DRARODOR.StandIn
                 case "select_customer_address": return SelectAddress(false);
                 case "select_supplier_address": return SelectAddress(true);
                 case "get_all_resource_strings": return GetAllResourceStrings();
+                case "get_users": return GetUsers();
                 default:
                     _env.Log("unbekannter Aufruf");
                     return 1;
@@ -458,6 +459,16 @@ namespace DRARODOR.StandIn
                 new XElement("Resources", resources.Select(r => new XElement("Resource",
                     new XElement("Id", r.Key.ToString(CultureInfo.InvariantCulture)), new XElement("Text", r.Value))))));
             _env.Log($"{file}: {resources.Count} Texte ({_data.LanguageId})");
+            return 0;
+        }
+
+        /// <summary>The user list WelleRex's ConfigurationHandling.ReadDrarodorUsers reads (drarodor_users/users/user_data).</summary>
+        private int GetUsers()
+        {
+            string file = StandInEnvironment.NativePath(_env.Value("result_file_path"));
+            WriteXml(file, new XElement("drarodor_users", new XElement("users", _data.Users.Select(u => new XElement("user_data",
+                new XElement("user_code", u.Function), new XElement("user_name", u.Name), new XElement("email", u.Email))))));
+            _env.Log($"{file}: {_data.Users.Count} Benutzer");
             return 0;
         }
 

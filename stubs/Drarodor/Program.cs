@@ -54,7 +54,7 @@ namespace DRARODOR.StandIn
             "offer", "calendar_offer", "inquiry", "letter", "phonecall", "open_folder_customer", "open_folder_supplier",
             "open_folder_order", "open_schedule", "open_order", "open_print", "emailList", "email_data", "orderItems",
             "orderData", "no_domain_search", "ask_salutations", "select_text_block", "import_text_blocks",
-            "select_customer_address", "select_supplier_address", "get_all_resource_strings", "selectRecipients",
+            "select_customer_address", "select_supplier_address", "get_all_resource_strings", "get_users", "selectRecipients",
             "multi_email", "CheckFiltered"
         };
 
