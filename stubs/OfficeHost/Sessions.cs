@@ -131,7 +131,7 @@ namespace OfficeHost
         public const string ReadRibbonId = "Microsoft.Outlook.Mail.Read";
         public const string ComposeRibbonId = "Microsoft.Outlook.Mail.Compose";
 
-        private OutlookSession() { }
+        private OutlookSession() { RibbonUI.Invalidated += id => _tabVisible.Clear(); }
 
         /// <summary>Starts an Outlook add-in headless: opens the store (made when missing) with one Explorer on the Inbox,
         /// then runs the add-in's VSTO start (ribbon, Startup). Once per process and assembly: a second call returns
@@ -172,11 +172,21 @@ namespace OfficeHost
                 {
                     var tab = c;
                     while (tab != null && tab.Kind != "tab") tab = tab.Parent;
-                    if (tab == null || RibbonFor(id).IsVisible(tab, insp)) return (id, insp);
+                    if (tab == null || TabVisible(id, tab, insp)) return (id, insp);
                 }
             }
             var ce = RibbonFor(ExplorerRibbonId)?.Xml.Find(controlId);
             return (ExplorerRibbonId, ce != null && ce.InContextMenu ? (object)Explorer.Selection : Explorer);
+        }
+
+        // Office asks a tab's getVisible when the window's ribbon is shown and on Invalidate, not at every click.
+        private readonly Dictionary<(object, RibbonXControl), bool> _tabVisible = new Dictionary<(object, RibbonXControl), bool>();
+
+        private bool TabVisible(string ribbonId, RibbonXControl tab, object window)
+        {
+            if (!_tabVisible.TryGetValue((window, tab), out bool visible))
+                _tabVisible[(window, tab)] = visible = RibbonFor(ribbonId).IsVisible(tab, window);
+            return visible;
         }
 
         /// <summary>Makes a folder (path relative to the store, e.g. "Inbox/Projekte") the Explorer's current folder.</summary>

@@ -40,11 +40,11 @@ Public Class ExplorerJobTests
         Loop
     End Function
 
-    Private Function SelectNewMail(subject As String, from As String) As Outlook.MailItem
+    Private Function SelectNewMail(subject As String, from As String, Optional fromAttributes As String = "") As Outlook.MailItem
         Dim session = m_fixture.Session
         session.SelectFolder("Inbox")
         File.WriteAllText(Path.Combine(session.Application.Store.Root, "Inbox", Guid.NewGuid().ToString("N").ToUpper() & ".mail.xml"),
-            $"<mail><from address=""{from}"" /><to address=""max.muster@firma.example"" />" &
+            $"<mail><from address=""{from}"" {fromAttributes}/><to address=""max.muster@firma.example"" />" &
             $"<subject>{subject}</subject><sent>{Date.Now.AddHours(-1):s}</sent><received>{Date.Now.AddHours(-1):s}</received><body>-</body></mail>")
         Return session.Select(subject).Single()
     End Function
@@ -80,6 +80,13 @@ Public Class ExplorerJobTests
     End Sub
 
     <Fact>
+    Public Sub ExchangeSender_IsPassedWithItsSmtpAddress()
+        SelectNewMail("Termin Abnahme", "/O=FIRMA/OU=EXCHANGE/CN=RECIPIENTS/CN=TBERGER", "type=""EX"" smtp=""t.berger@muster-maschinenbau.test"" ")
+        m_fixture.Session.Click("COIExplorerButtonShowInfo", m_fixture.Session.Explorer)
+        Assert.Contains("/emailList:S:t.berger@muster-maschinenbau.test;R:", WaitForLogLine("/info"))
+    End Sub
+
+    <Fact>
     Public Sub NoMailSelected_ShowsMessage_CallsNothing()
         Dim session = m_fixture.Session
         session.Select(New Outlook.MailItem() {})
@@ -110,9 +117,9 @@ Public Class ExplorerJobTests
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.Modal AndAlso Not handled.Contains(x))
-                                   If f Is Nothing OrElse handled.Count >= answers.Length Then Return
+                                   If f Is Nothing Then Return
                                    handled.Add(f)
-                                   answers(handled.Count - 1)(f)
+                                   If handled.Count <= answers.Length Then answers(handled.Count - 1)(f)
                                    If f.Visible Then f.Close()
                                End Sub
         timer.Start()
@@ -170,7 +177,7 @@ Public Class ExplorerJobTests
     <Fact>
     Public Sub OrderAndProcessWithPositions_FromPdfOrBody_ItemsFilePassed()
         Dim mail = SelectNewMail("Bestellung Lagerböcke", "t.berger@muster-maschinenbau.test")
-        mail.Body = "Bitte liefern:" & vbCrLf & "3 Stk Art.-Nr. AB-100"
+        mail.Body = "Bitte liefern:" & vbCrLf & "4 Stk Art.-Nr. FL-5500"
         Dim pdf = Path.Combine(m_fixture.Folder, "bestellung.pdf")
         Dim builder As New UglyToad.PdfPig.Writer.PdfDocumentBuilder()
         Dim font = builder.AddStandard14Font(UglyToad.PdfPig.Fonts.Standard14Fonts.Standard14Font.Helvetica)
@@ -183,12 +190,13 @@ Public Class ExplorerJobTests
 
         ClickAndAnswer("COIExplorerButtonNewOrderPositions", Answer(Of FrmAskOrderItemsSource)(
             Sub(f)
+                f.dgData.ClearSelection()
                 f.dgData.Rows(1).Selected = True
                 f.CmdOk.PerformClick()
             End Sub))
         Dim line = WaitForLogLine("/order")
-        Assert.True(line.Contains("Kunde 10001: neu: Auftrag, 2 Positionen"), line)
-        Dim items = XDocument.Load(line.Split({"/orderItems:"}, StringSplitOptions.None)(1).Split(" "c)(0).Trim(""""c).Replace("", "/"))
+        Assert.True(line.Contains("Kunde 10001 Muster Maschinenbau GmbH: neu: Auftrag, 2 Positionen"), line)
+        Dim items = XDocument.Load(line.Split({"/orderItems:"}, StringSplitOptions.None)(1).Split(" "c)(0).Trim(""""c).Replace("\", "/"))
         Assert.Equal({"SW-M8X40", "FL-5500"}, items.Descendants("ArticleNumber").Select(Function(e) e.Value))
         Assert.Equal({"5", "2"}, items.Descendants("Quantity").Select(Function(e) e.Value))
 
@@ -198,6 +206,7 @@ Public Class ExplorerJobTests
                                               f.buCreate.PerformClick()
                                           End Sub),
             Answer(Of FrmAskOrderItemsSource)(Sub(f) f.CmdOk.PerformClick()))
-        Assert.Contains("Kunde 10001: neu: Angebot, 1 Positionen", WaitForLogLine("/offer"))
+        line = WaitForLogLine("/offer")
+        Assert.True(line.Contains("Kunde 10001 Muster Maschinenbau GmbH: neu: Angebot, 1 Positionen"), line)
     End Sub
 End Class

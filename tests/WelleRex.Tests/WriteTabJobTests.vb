@@ -142,7 +142,8 @@ Partial Public Class WriteTabJobTests
             Finally
                 timer.Stop()
             End Try
-            Assert.True(m_steps.Count = 0, "Nicht erschienene Dialoge: " & m_steps.Count & "; gesehen: " & String.Join(" | ", Seen))
+            Assert.True(m_steps.Count = 0 AndAlso Not Seen.Any(Function(s) s.StartsWith("Unerwartet") OrElse s.StartsWith("Zeitüberschreitung")),
+                        "Nicht erschienene Dialoge: " & m_steps.Count & "; gesehen: " & String.Join(" | ", Seen))
         End Sub
 
         Private Sub Tick(sender As Object, e As EventArgs)
@@ -219,7 +220,7 @@ Partial Public Class WriteTabJobTests
         Assert.True(insp.IsClosed)
         Assert.False(DRARODORGlob.ArchivHandlingData.MultiSendOn)
         ' m_ArchiveTimer archiviert die Dateien nach und legt beide Mails zurück nach "Gesendete Elemente".
-        Assert.True(WaitFor(Function() SentMails("Anfrage Flanschlager 55 mm").All(Function(m) CType(m.Parent, Outlook.MAPIFolder).Name = "Sent Items")))
+        Assert.True(WaitFor(Function() SentMails("Anfrage Flanschlager 55 mm").Where(Function(m) CType(m.Parent, Outlook.MAPIFolder).Name = "Sent Items").Count = 2))
         Assert.Equal(2, NewLogLines().Where(Function(l) l.Contains("""Anfrage Flanschlager 55 mm"": Lieferant") AndAlso l.Contains(" archiviert")).Count)
     End Sub
 
@@ -334,9 +335,11 @@ Partial Public Class WriteTabJobTests
         Click("COIWriteButtonOpenFolderSupplier", insp)
         Click("COIWriteButtonOpenFolderOrder", insp)
 
-        Dim expected = {"-> Kundenordner: Kunde 10001 Muster Maschinenbau GmbH: Ordner", "-> Lieferantenordner: Lieferant 70001 Stahlhandel Nord GmbH: Ordner", "-> Auftragsordner: Auftrag A-2026-1001: Ordner"}
+        Dim expected = {"/open_folder_customer /emailList:t.berger@muster-maschinenbau.test -> Kundenordner: Kunde 10001 Muster Maschinenbau GmbH: Ordner",
+                        "/open_folder_supplier /emailList:j.petersen@stahlhandel-nord.test -> Lieferantenordner: Lieferant 70001 Stahlhandel Nord GmbH: Ordner",
+                        "/open_folder_order /email_data:"}
         Assert.True(WaitFor(Function() expected.All(Function(e) NewLogLines().Any(Function(l) l.Contains(e)))), String.Join(vbLf, NewLogLines()))
-        Assert.Contains(NewLogLines(), Function(l) l.Contains("/open_folder_customer /emailList:t.berger@muster-maschinenbau.test ->"))
+        Assert.Contains("-> Auftragsordner: Auftrag A-2026-1001: Ordner", NewLogLines().First(Function(l) l.Contains(expected(2))))
     End Sub
 
     <Fact>
