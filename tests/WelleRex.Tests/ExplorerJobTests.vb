@@ -90,24 +90,14 @@ Public Class ExplorerJobTests
     Public Sub NoMailSelected_ShowsMessage_CallsNothing()
         Dim session = m_fixture.Session
         session.Select(New Outlook.MailItem() {})
-        Dim seen As New List(Of String)
-        Dim timer As New Timer With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm").ToList()
-                                       seen.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                                       f.Close()
-                                   Next
-                               End Sub
-        timer.Start()
-        Try
-            session.Click("COIExplorerButtonShowInfo", session.Explorer)
-        Finally
-            timer.Stop()
-        End Try
-        Assert.Equal({DRARODORGlob.GetResourceString("ui.message.noEmailSelected")}, seen)
+        Dim seen As String = Nothing
+        ' Mono zeichnet den Meldungstext selbst; er steht im Feld msgbox_text der MessageBoxForm.
+        ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f) seen = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+        Assert.Equal(DRARODORGlob.GetResourceString("ui.message.noEmailSelected"), seen)
         Threading.Thread.Sleep(500)
         Assert.Empty(LogLines().Skip(m_logStart))
     End Sub
+
     ''' <summary>
     ''' Klickt einen Knopf und bedient die modalen Dialoge, die dabei der Reihe nach aufgehen (je einer
     ''' Antwort); ein danach noch offener Dialog wird geschlossen.
