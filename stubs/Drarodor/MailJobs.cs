@@ -96,6 +96,7 @@ namespace DRARODOR.StandIn
         /// <summary>The order data of a status mail (root MailJobOrderData), taken from the order and its customer.</summary>
         private static XElement OrderData(XElement job, Order order, Partner customer, Contact contact, string receiver, ErpData data)
         {
+            // Quantity is read as text in the reader's culture, LSQuantity as an XML number.
             string Number(double d) => d.ToString("0.##", CultureInfo.CurrentCulture);
             return new XElement("MailJobOrderData",
                 new XElement("OrderNoRep", order?.No ?? ""),
@@ -125,7 +126,7 @@ namespace DRARODOR.StandIn
                     new XElement("ArticleCode", p.Article),
                     new XElement("ArticleName", p.Name),
                     new XElement("Quantity", Number(p.Quantity)),
-                    new XElement("LSQuantity", Number(p.Delivered))))));
+                    new XElement("LSQuantity", p.Delivered.ToString(CultureInfo.InvariantCulture))))));
         }
 
         private int NextId()

@@ -1,9 +1,9 @@
 Imports System.IO
 
 ''' <summary>
-''' Mail-Jobs von WelleRex mit dem DRARODORMailJob-Stand-in: Statusmail aus ihrer .msg-Vorlage
-''' mit den Auftragsdaten, einfache Mail aus sys_dats\MailJobTemplate.msg, danach die
-''' Reminder-Übersicht über DRARODOREmailReminderAnzeige.exe.
+''' Mail-Jobs von WelleRex mit dem DRARODORMailJob-Stand-in (Lauf frequent des Handler-Timers):
+''' Statusmail aus ihrer .msg-Vorlage mit den Auftragsdaten, einfache Mail aus
+''' sys_dats\MailJobTemplate.msg, danach die Reminder-Übersicht über DRARODOREmailReminderAnzeige.exe.
 ''' </summary>
 <Collection("DRARODORGlob")>
 Public Class MailJobTests
@@ -28,23 +28,31 @@ Public Class MailJobTests
     Public Sub MailJobHandler_SendsStatusAndPlainJob_ThenShowsReminderOverview()
         Dim jobs = Path.Combine(m_fixture.DrarodorFolder, "StandInData", "MailJobs")
         File.Copy(Path.Combine(jobs, "Beispiele", "Lieferstatus.xml"), Path.Combine(jobs, "Lieferstatus.xml"))
-        File.Copy(Path.Combine(jobs, "Beispiele", "Nachricht.xml"), Path.Combine(jobs, "Nachricht.xml"))
+        File.WriteAllText(Path.Combine(jobs, "Nachricht.xml"), File.ReadAllText(Path.Combine(jobs, "Beispiele", "Nachricht.xml")).Replace("Lauf=""startup""", "Lauf=""frequent"""))
         ' Ein eigener, noch nicht fälliger Reminder: die Übersicht wird gezeigt, gesendet wird er nicht.
         Dim handling = DRARODORGlob.EmailReminderSettings.EmailReminderSettingsHandling
         Dim reminderMail As Outlook.MailItem = m_fixture.Session.Application.CreateItem(Outlook.OlItemType.olMailItem)
         reminderMail.Subject = "Rückfrage Lieferung"
         handling.CreateNewEmailReminder(reminderMail, New VelteRix.EmailReminderSettings("max.muster@firma.example", "chef@firma.example", Date.Now.AddDays(1), Nothing, ""))
+        ' Die eigenen Adressen für den Filter der Übersicht, wie beim Anlegen eines Reminders.
+        DRARODORGlob.CreateAddressInfoInDrarodorClient()
         DRARODORGlob.EmailReminderSettings.EmailReminderOverviewAutoShow = True
         DRARODORGlob.EmailReminderSettings.EmailReminderOverviewNextShowDateTime = Date.Now.AddMinutes(-1)
+        ' Der Timer des beim Start angelegten Handlers (5 Minuten) läuft für den Test gleich ab.
+        Dim timer As Timers.Timer = Nothing
+        Assert.True(ArchiveJobTests.WaitFor(Function()
+                                                timer = GetType(COAMailJobHandler).GetField("_mailJobTimer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MailJobHelper.MailJobHandler)
+                                                Return timer IsNot Nothing
+                                            End Function, 30))
+        timer.Interval = 200
         Try
-            ' Wie ThisAddIn nach dem Start: der Startlauf läuft im eigenen Thread.
-            Dim handler As New COAMailJobHandler()
             Assert.True(ArchiveJobTests.WaitFor(Function() SentMail("Ihr Auftrag A-2026-1001") IsNot Nothing AndAlso
                                                            DRARODORGlob.EmailReminderSettings.EmailReminderOverviewNextShowDateTime > Date.Now, 60))
 
             Dim status = SentMail("Status Ihres Auftrags A-2026-1001")
             Assert.Equal("max.muster@firma.example", status.SenderEmailAddress)
-            Assert.Contains("Ihr Auftrag A-2026-1001 (Ihre Bestellung 4500123 vom ", status.HTMLBody)
+            Assert.Equal("t.berger@muster-maschinenbau.test", status.To)
+            Assert.Contains($"Ihr Auftrag A-2026-1001 (Ihre Bestellung 4500123 vom {New Date(2026, 12, 1).ToShortDateString}) ", status.HTMLBody)
             Assert.Contains("hat den Status 40 - versandbereit.", status.HTMLBody)
             Assert.Contains("<table><tr><td>12</td><td>0</td><td>AB-100</td>", status.HTMLBody)
             Assert.Contains("</tr><tr><td>4</td><td>2</td><td>AB-200</td>", status.HTMLBody)
@@ -58,12 +66,49 @@ Public Class MailJobTests
             Assert.StartsWith("<p>Guten Tag Herr Berger, Ihr Auftrag A-2026-1001 ist in Fertigung.</p><html><body><p>Mit freundlichen Grüßen</p><p>Katrin Weber", plain.HTMLBody)
             Assert.False(DRARODORGlob.ArchivHandlingData.MultiSendOn)
 
-            Assert.True(ArchiveJobTests.WaitFor(Function() File.ReadAllText(Path.Combine(m_fixture.DrarodorFolder, "StandInData", "log.txt")).Contains("1 von 1 Wiedervorlagen (gefiltert) angezeigt"), 30))
+            Assert.True(ArchiveJobTests.WaitFor(Function() File.ReadAllLines(Path.Combine(m_fixture.DrarodorFolder, "StandInData", "log.txt")).
+                                                    Any(Function(l) l Like "*DRARODOREmailReminderAnzeige /CheckFiltered:1 -> [1-9]* von * (gefiltert) angezeigt"), 30))
         Finally
+            timer.Interval = 5 * 60 * 1000
             DRARODORGlob.EmailReminderSettings.EmailReminderOverviewAutoShow = False
-            For Each reminder In handling.ReadAllEmailReminders().Item3.ToList
+            For Each reminder In handling.ReadAllEmailReminders().Item3.Where(Function(r) r.Settings.EmailSubject = reminderMail.Subject).ToList
                 handling.DeleteEmailReminder(reminder)
             Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StatusMail_SpellMarkupAndCaseOfPlaceholders_EachBlockPerPosition()
+        Dim template = Path.Combine(m_fixture.Folder, "Status.msg")
+        Dim data = Path.Combine(m_fixture.Folder, "MailJobOrderData_Regel.xml")
+        File.WriteAllText(template, "<mail><subject>Regel {auftragsnr}</subject><html><![CDATA[<p>{<span class=SpellE>Anrede</span>}</p>" &
+                          "{positionen}<li>{ArtikelNr} {Menge}</li>{/Positionen}|{Positionen}{artikelnr};{/positionen}]]></html></mail>")
+        File.WriteAllText(data, "<MailJobOrderData><OrderNoRep>A-1</OrderNoRep><Salutation>Hallo Anna</Salutation><Positions>" &
+                          "<Position><ArticleCode>X1</ArticleCode><Quantity>2</Quantity></Position>" &
+                          "<Position><ArticleCode>X2</ArticleCode><Quantity>3</Quantity></Position></Positions></MailJobOrderData>")
+
+        Call New MailJobData With {.MailJobType = "StatusEmail", .HtmlFile = template, .EmailDataXmlFilePath = data, .Receiver = "anna@kunde.example"}.Send()
+
+        Assert.Equal("<p>Hallo Anna</p><li>X1 2</li><li>X2 3</li>|X1;X2;", SentMail("Regel A-1").HTMLBody)
+        Assert.False(File.Exists(data))
+    End Sub
+
+    <Fact>
+    Public Sub ReminderOverview_ShownOnceUntilIntervalPassed()
+        Dim log = Path.Combine(m_fixture.DrarodorFolder, "StandInData", "log.txt")
+        Dim shown = Function() File.ReadAllLines(log).Count(Function(l) l.Contains("DRARODOREmailReminderAnzeige /CheckFiltered:1"))
+        Dim before = shown()
+        DRARODORGlob.EmailReminderSettings.EmailReminderOverviewAutoShow = True
+        DRARODORGlob.EmailReminderSettings.EmailReminderOverviewNextShowDateTime = Date.Now.AddMinutes(-1)
+        Try
+            DRARODORGlob.ShowEmailReminderOverview()
+            DRARODORGlob.ShowEmailReminderOverview()
+            Assert.True(ArchiveJobTests.WaitFor(Function() shown() > before, 30))
+            Threading.Thread.Sleep(2000)
+            Assert.Equal(before + 1, shown())
+            Assert.InRange(DRARODORGlob.EmailReminderSettings.EmailReminderOverviewNextShowDateTime, Date.Now.AddHours(4).AddMinutes(-1), Date.Now.AddHours(4))
+        Finally
+            DRARODORGlob.EmailReminderSettings.EmailReminderOverviewAutoShow = False
         End Try
     End Sub
 

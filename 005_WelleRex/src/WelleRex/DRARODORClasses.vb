@@ -44,7 +44,7 @@ Public Class COAMailJobHandler
         DRARODORGlob.WriteLog("COAMailJobHandler.startupRoutine Start startup Automail routine", mjEventId)
         ' The timestamp has one-second resolution, so each run writes to its own file.
         Dim resultFile As String = IO.Path.Combine(DRARODORGlob.DrarodorApp.DRARODORLocalTempPath, "Emails" & Now.ToString("yyyyMMdd_HHmmss") & ".xml")
-        Dim job As New ProcessStartInfo(IO.Path.Combine(DRARODORGlob.DrarodorApp.DrarodorLocalPath, "DRARODORMailJob.exe"), "--mode=startup --resultPath=" & resultFile)
+        Dim job As New ProcessStartInfo(IO.Path.Combine(DRARODORGlob.DrarodorApp.DrarodorLocalPath, "DRARODORMailJob.exe"), "--mode=startup --resultPath=""" & resultFile & """")
         Dim p As Process = Process.Start(job)
         ' The result file is only looked at after the job has exited. If no file was written,
         ' nothing is sent.
@@ -63,7 +63,7 @@ Public Class COAMailJobHandler
     Private Sub frequentRoutine()
         DRARODORGlob.WriteLog("COAMailJobHandler.frequentRoutine Start frequent Automail routine", mjEventId + 20)
         Dim resultFile As String = IO.Path.Combine(DRARODORGlob.DrarodorApp.DRARODORLocalTempPath, "Emails" & Now.ToString("yyyyMMdd_HHmmss") & ".xml")
-        Dim job As New ProcessStartInfo(IO.Path.Combine(DRARODORGlob.DrarodorApp.DrarodorLocalPath, "DRARODORMailJob.exe"), "--mode=frequent --resultPath=" & resultFile)
+        Dim job As New ProcessStartInfo(IO.Path.Combine(DRARODORGlob.DrarodorApp.DrarodorLocalPath, "DRARODORMailJob.exe"), "--mode=frequent --resultPath=""" & resultFile & """")
         Dim p As Process = Process.Start(job)
         DRARODORGlobalsHelper.DRARODORGlob.WriteLog("COAMailJobHandler.frequentRoutine: DRARODORMailJob.exe gestartet", mjEventId + 21)
         p.WaitForExit()

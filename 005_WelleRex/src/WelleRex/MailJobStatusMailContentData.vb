@@ -292,7 +292,7 @@ Namespace WelleRex
             End Get
             Set(value As String)
                 ' As with EntryDate, text that does not parse sets the field to DateTime.MinValue.
-                DateTime.TryParse(value, m_customerOrderDate)
+                DateTime.TryParse(value, Globalization.CultureInfo.GetCultureInfo("de-DE"), Globalization.DateTimeStyles.None, m_customerOrderDate)
             End Set
         End Property
 
