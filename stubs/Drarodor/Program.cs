@@ -147,12 +147,14 @@ namespace DRARODOR.StandIn
         public void Log(string result)
         {
             string line = $"{DateTime.Now:yyyy-MM-dd HH:mm:ss} {ProgramName} {RawArguments} -> {result}{Environment.NewLine}";
-            for (int attempt = 0; attempt < 20; attempt++)
+            // Mono does not keep other processes out of an open file: a lock file made with CreateNew does.
+            for (int attempt = 0; attempt < 100; attempt++)
             {
                 try
                 {
                     Directory.CreateDirectory(DataFolder);
-                    File.AppendAllText(LogFile, line, new UTF8Encoding(false));
+                    using (new FileStream(LogFile + ".lock", FileMode.CreateNew, FileAccess.Write, FileShare.None, 1, FileOptions.DeleteOnClose))
+                        File.AppendAllText(LogFile, line, new UTF8Encoding(false));
                     return;
                 }
                 catch (IOException)
