@@ -277,7 +277,7 @@ Public Class DRARODORGlobals
 
             ' XML-Dokument erzeugen
             fWriter.WriteStartDocument()
-            fWriter.WriteStartElement("TellaLia")
+            fWriter.WriteStartElement("WelleRex")
             fWriter.WriteAttributeString("version", COA_ConfigVersion)
 
             ' Konfigurationsdaten schreiben
@@ -585,7 +585,7 @@ Public Class DRARODORGlobals
         fLanguageResource = New COADefaultLanguageResource(COA_Rs_RibBoilerPlateTextInsert, "Textbaustein einfügen")
         _DefaultLanguageResources.Add(fLanguageResource)
 
-        fLanguageResource = New COADefaultLanguageResource(COA_Rs_RibBoilerPlateTextInsertToolTip, "Textbaustein auswählen und in Dokument einfügen")
+        fLanguageResource = New COADefaultLanguageResource(COA_Rs_RibBoilerPlateTextInsertToolTip, "Textbaustein auswählen und in E-Mail einfügen")
         _DefaultLanguageResources.Add(fLanguageResource)
 
         fLanguageResource = New COADefaultLanguageResource(COA_Rs_RibCustomerAddressInsert, "Kunden- Adresse")

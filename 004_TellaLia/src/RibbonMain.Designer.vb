@@ -143,7 +143,7 @@ Partial Class RibbonMain
         Me.CmdAbout.Image = My.Resources.Resources.help_32
         Me.CmdAbout.Label = "Über TellaLia"
         Me.CmdAbout.Name = "CmdAbout"
-        Me.CmdAbout.ScreenTip = "Informationen zu TellaLia"
+        Me.CmdAbout.ScreenTip = "Informationen zu WelleRex"
         Me.CmdAbout.ShowImage = True
         '
         'GroupInfo
@@ -154,7 +154,7 @@ Partial Class RibbonMain
         '
         'LblVersion
         '
-        Me.LblVersion.Label = "Version 1.054 (22.12.017)"
+        Me.LblVersion.Label = "Verion 1.054 (22.12.017)"
         Me.LblVersion.Name = "LblVersion"
         '
         'RibbonMain

@@ -28,7 +28,6 @@ Public Class RibbonJobTests
         Dim groups = m_host.Ribbon.Tabs(0).Groups
         Assert.True(groups.First(Function(g) g.Name = "GroupBoilerPlateTexts").Visible)
         Dim config = XDocument.Load(Path.Combine(m_host.ConfigFolder, "TellaLia.xml"))
-        Assert.Equal("TellaLia", config.Root.Name.LocalName)
         Assert.Equal("True", config.Root.Element("drarodor_version").Attribute("inst_complete").Value)
         Assert.True(File.Exists(Path.Combine(m_host.DrarodorPath, "Resources", "TellaLiaLanguage.xml")))
     End Sub

@@ -40,11 +40,12 @@ Public Class ExplorerJobTests
         Loop
     End Function
 
-    Private Function SelectNewMail(subject As String, from As String, Optional fromAttributes As String = "") As Outlook.MailItem
+    Private Function SelectNewMail(subject As String, from As String, Optional fromAttributes As String = "",
+                                   Optional toXml As String = "<to address=""max.muster@firma.example"" />") As Outlook.MailItem
         Dim session = m_fixture.Session
         session.SelectFolder("Inbox")
         File.WriteAllText(Path.Combine(session.Application.Store.Root, "Inbox", Guid.NewGuid().ToString("N").ToUpper() & ".mail.xml"),
-            $"<mail><from address=""{from}"" {fromAttributes}/><to address=""max.muster@firma.example"" />" &
+            $"<mail><from address=""{from}"" {fromAttributes}/>{toXml}" &
             $"<subject>{subject}</subject><sent>{Date.Now.AddHours(-1):s}</sent><received>{Date.Now.AddHours(-1):s}</received><body>-</body></mail>")
         Return session.Select(subject).Single()
     End Function
@@ -86,6 +87,96 @@ Public Class ExplorerJobTests
         Assert.Contains("/emailList:S:t.berger@muster-maschinenbau.test;R:", WaitForLogLine("/info"))
     End Sub
 
+    ''' <summary>
+    ''' Archiv und neuer Vorgang: die in FrmAskProcessType gewählte Art geht als Schalter an den
+    ''' Messenger, Abbrechen ruft nichts auf.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowArchiveAndNewProcess_ChosenProcessTypeIsCalled()
+        Dim session = m_fixture.Session
+        SelectNewMail("Nachbestellung Lagerböcke", "t.berger@muster-maschinenbau.test")
+        session.Click("COIExplorerButtonShowArchive", session.Explorer)
+        Dim line = WaitForLogLine("/archiv")
+        Assert.True(line.Contains("/emailList:S:t.berger@muster-maschinenbau.test;R:max.muster@firma.example -> Archiv: Kunde 10001 "), line)
+
+        For Each choice In {(New Func(Of FrmAskProcessType, RadioButton)(Function(f) f.rbOffer), "/offer", "Angebot"),
+                            (New Func(Of FrmAskProcessType, RadioButton)(Function(f) f.rbCalendarOffer), "/calendar_offer", "Terminangebot"),
+                            (New Func(Of FrmAskProcessType, RadioButton)(Function(f) f.rbInquiry), "/inquiry", "Anfrage")}
+            ClickAndAnswer("COIExplorerButtonNewProcess", Answer(Of FrmAskProcessType)(Sub(f)
+                                                                                          choice.Item1(f).PerformClick()
+                                                                                          f.buCreate.PerformClick()
+                                                                                      End Sub))
+            line = WaitForLogLine(choice.Item2)
+            Assert.True(line.Contains($"-> {choice.Item3}: Kunde 10001 Muster Maschinenbau GmbH: neu: {choice.Item3}"), line)
+        Next
+        Dim count = LogLines().Count
+        ClickAndAnswer("COIExplorerButtonNewProcess", Answer(Of FrmAskProcessType)(Sub(f) f.buCancel.PerformClick()))
+        Threading.Thread.Sleep(500)
+        Assert.Equal(count, LogLines().Count)
+    End Sub
+
+    ''' <summary>
+    ''' Auftragsordner, Termine und Druck bekommen die DRARODOROpenOrderFolder-Datei mit dem Betreff.
+    ''' </summary>
+    <Fact>
+    Public Sub OpenFolderOrderScheduleAndPrint_PassSubjectFile()
+        Dim session = m_fixture.Session
+        SelectNewMail("AW: Liefertermin A-2026-1001", "t.berger@muster-maschinenbau.test")
+        For Each call_ In {("COIExplorerButtonOpenFolderOrder", "/open_folder_order", "-> Auftragsordner: Auftrag A-2026-1001: Ordner "),
+                          ("COIExplorerButtonOpenSchedule", "/open_schedule", "-> Termine: Auftrag A-2026-1001: Termin 15.01.2027"),
+                          ("COIExplorerButtonOpenPrint", "/open_print", "-> Druck: Auftrag A-2026-1001: Druck ")}
+            session.Click(call_.Item1, session.Explorer)
+            Dim line = WaitForLogLine(call_.Item2)
+            Assert.True(line.Contains(call_.Item3), line)
+            Dim dataFile = line.Split({"/email_data:"}, StringSplitOptions.None)(1).Split(" "c)(0).Trim(""""c).Replace("\", "/")
+            Assert.Equal("AW: Liefertermin A-2026-1001", XDocument.Load(dataFile).Element("DRARODOROpenOrderFolder").Element("subject").Value)
+        Next
+        Assert.Contains("AB-100", File.ReadAllText(Path.Combine(m_fixture.DrarodorFolder, "StandInData", "Druck", "A-2026-1001.txt")))
+    End Sub
+
+    ''' <summary>
+    ''' CheckDataOkOrder: fehlt eine Empfängeradresse, fragt es mit den gefundenen Adressen nach (Nein
+    ''' ruft nichts auf, Ja ruft mit ihnen auf); ist keine Adresse brauchbar, kommt nur die Meldung.
+    ''' </summary>
+    <Fact>
+    Public Sub CheckDataOkOrder_AddressMissing_AsksToContinue_NoneUsable_OnlyMessage()
+        SelectNewMail("Lieferschein fehlt", "t.berger@muster-maschinenbau.test",
+                      toXml:="<to address=""max.muster@firma.example"" /><to name=""Lager"" address="""" />")
+        Dim seen As String = Nothing
+        ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f)
+                                                        seen = CStr(Field(f, "msgbox_text"))
+                                                        Press(f, "No")
+                                                    End Sub)
+        Assert.StartsWith(DRARODORGlob.GetResourceString("ui.message.errorOnGetSomeEmailAddresses"), seen)
+        Assert.Contains(DRARODORGlob.GetResourceString("ui.message.errorOnGetSomeRecipientAddresses"), seen)
+        Assert.EndsWith(vbNewLine & "S:t.berger@muster-maschinenbau.test;R:max.muster@firma.example", seen)
+        Threading.Thread.Sleep(500)
+        Assert.Empty(LogLines().Skip(m_logStart))
+        ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f) Press(f, "Yes"))
+        Assert.Contains("/emailList:S:t.berger@muster-maschinenbau.test;R:max.muster@firma.example ", WaitForLogLine("/info"))
+
+        SelectNewMail("Ohne Adressen", "", toXml:="")
+        ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f) seen = CStr(Field(f, "msgbox_text")))
+        Assert.Equal(String.Join(vbNewLine & vbNewLine, {"ui.message.noEmailAddressesForFurtherHandling", "ui.message.noSenderAddressFound",
+                                                         "ui.message.errorOnGetRecipientAddresses"}.Select(AddressOf DRARODORGlob.GetResourceString)), seen)
+        Threading.Thread.Sleep(500)
+        Assert.Single(LogLines().Skip(m_logStart))
+    End Sub
+
+    <Fact>
+    Public Sub SeveralMailsSelected_ShowsMessage_CallsNothing()
+        Dim session = m_fixture.Session
+        Dim first = SelectNewMail("Sammelbestellung Teil 1", "t.berger@muster-maschinenbau.test")
+        session.Select(first, SelectNewMail("Sammelbestellung Teil 2", "t.berger@muster-maschinenbau.test"))
+        For Each id In {"COIExplorerButtonShowArchive", "COIExplorerButtonNewProcess", "COIExplorerButtonOpenPrint"}
+            Dim seen As String = Nothing
+            ClickAndAnswer(id, Sub(f) seen = CStr(Field(f, "msgbox_text")))
+            Assert.Equal(DRARODORGlob.GetResourceString("ui.message.noEmailSelected"), seen)
+        Next
+        Threading.Thread.Sleep(500)
+        Assert.Empty(LogLines().Skip(m_logStart))
+    End Sub
+
     <Fact>
     Public Sub NoMailSelected_ShowsMessage_CallsNothing()
         Dim session = m_fixture.Session
@@ -100,7 +191,8 @@ Public Class ExplorerJobTests
 
     ''' <summary>
     ''' Klickt einen Knopf und bedient die modalen Dialoge, die dabei der Reihe nach aufgehen (je einer
-    ''' Antwort); ein danach noch offener Dialog wird geschlossen.
+    ''' Antwort); ein danach noch offener Dialog wird geschlossen. Die Antwort läuft nach dem Tick
+    ''' (Monos Timer tickt nicht, solange sein Tick läuft), so wird auch ein Dialog bedient, den sie öffnet.
     ''' </summary>
     Private Sub ClickAndAnswer(controlId As String, ParamArray answers() As Action(Of Form))
         Dim handled As New List(Of Form)
@@ -109,8 +201,11 @@ Public Class ExplorerJobTests
                                    Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.Modal AndAlso Not handled.Contains(x))
                                    If f Is Nothing Then Return
                                    handled.Add(f)
-                                   If handled.Count <= answers.Length Then answers(handled.Count - 1)(f)
-                                   If f.Visible Then f.Close()
+                                   Dim n = handled.Count
+                                   f.BeginInvoke(Sub()
+                                                     If n <= answers.Length Then answers(n - 1)(f)
+                                                     If f.Visible Then f.Close()
+                                                 End Sub)
                                End Sub
         timer.Start()
         Try
@@ -130,6 +225,13 @@ Public Class ExplorerJobTests
         If info Is Nothing Then info = form.GetType().GetField("_" & name, BindingFlags.NonPublic Or BindingFlags.Instance)
         Return info.GetValue(form)
     End Function
+
+    ''' <summary>
+    ''' Drückt in einer Meldung den Knopf mit dieser Aufschrift.
+    ''' </summary>
+    Private Shared Sub Press(form As Form, text As String)
+        form.Controls.OfType(Of Button).First(Function(b) b.Text = text).PerformClick()
+    End Sub
 
     <Fact>
     Public Sub Settings_OkSavesFlagsIntoConfig_AboutShowsInstanceAndPaths()
@@ -159,6 +261,53 @@ Public Class ExplorerJobTests
         Assert.Contains("DRARODOR", rows)
         Assert.Contains(m_fixture.DrarodorFolder, rows)
         Assert.Contains(DRARODORGlob.AddInData.AppDataPath, rows)
+    End Sub
+
+    ''' <summary>
+    ''' Zurücksetzen löscht WelleRex.xml und bittet den Host zu beenden; der Host-Stand-in meldet das
+    ''' nur (QuitRequested), der Testprozess läuft weiter.
+    ''' </summary>
+    <Fact>
+    Public Sub SettingsReset_DeletesConfig_AsksHostToQuit()
+        Dim quit = False
+        Dim onQuit As EventHandler = Sub(s, e) quit = True
+        AddHandler m_fixture.Session.QuitRequested, onQuit
+        Try
+            ClickAndAnswer("COIExplorerButtonSettings", Answer(Of FrmSettings)(Sub(f) Field(f, "m_buttonResetSettings").PerformClick()),
+                           Sub(f) Press(f, "Yes"))
+            Assert.False(File.Exists(m_fixture.ConfigFile))
+            Assert.True(quit)
+        Finally
+            RemoveHandler m_fixture.Session.QuitRequested, onQuit
+            DRARODORGlob.CreateConfigFile()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Archiveinstellungen: liest und schreibt die zwei Adress-.ini im DRARODOR-Verzeichnis,
+    ''' speichert WelleRex.Archiv.Server.XML im Serverpfad und lädt sie wieder.
+    ''' </summary>
+    <Fact>
+    Public Sub ArchiveSettings_EditAddressFiles_SaveAndLoadServerFile()
+        Dim ownIni = Path.Combine(m_fixture.DrarodorFolder, FrmArchiveSettings.constSettingsFileNameEmailAddrOwn)
+        Dim notAutoIni = Path.Combine(m_fixture.DrarodorFolder, FrmArchiveSettings.constSettingsFileNameEmailAddrNoAutoDetect)
+        File.WriteAllText(ownIni, "max.muster@firma.example")
+        Dim shown As String = Nothing
+        ClickAndAnswer("COIExplorerButtonSettings", Answer(Of FrmSettings)(Sub(f) Field(f, "m_buttonArchiveSettings").PerformClick()),
+            Answer(Of FrmArchiveSettings)(Sub(f)
+                                              shown = f.TbOwnEmailAddresses.Text
+                                              f.TbNotAutoAddresses.Text = "newsletter@stahlhandel-nord.test"
+                                              f.CmdSaveToServer.PerformClick()
+                                              f.TbOwnEmailAddresses.Text = ""
+                                              f.TbNotAutoAddresses.Text = ""
+                                              f.CmdLoadFromServer.PerformClick()
+                                              f.CmdOk.PerformClick()
+                                          End Sub))
+        Assert.Equal("max.muster@firma.example", shown)
+        Dim server = XDocument.Load(Path.Combine(DRARODORGlob.DrarodorApp.DrarodorServerPath.Replace("\", "/"), "WelleRex.Archiv.Server.XML")).Root
+        Assert.Equal("newsletter@stahlhandel-nord.test", server.Element("not_auto_addresses").Value)
+        Assert.Equal("max.muster@firma.example", File.ReadAllText(ownIni))
+        Assert.Equal("newsletter@stahlhandel-nord.test", File.ReadAllText(notAutoIni))
     End Sub
     ''' <summary>
     ''' Auftrag mit Positionen aus der PDF-Anlage, Angebot mit Positionen aus dem Mailtext: die
