@@ -31,6 +31,13 @@ Public Class ExplorerJobTests
         Return If(File.Exists(log), File.ReadAllLines(log).ToList(), New List(Of String))
     End Function
 
+    ''' <summary>
+    ''' Aufrufe des Messengers seit Testbeginn (ohne den Mail-Job, den der Start-Timer einmal ruft).
+    ''' </summary>
+    Private Function MessengerCalls() As List(Of String)
+        Return LogLines().Skip(m_logStart).Where(Function(l) l.Contains(" DRARODORMessageVonEmail ")).ToList()
+    End Function
+
     Private Function WaitForLogLine(command As String) As String
         Dim until = Date.Now.AddSeconds(30)
         Do
@@ -109,10 +116,10 @@ Public Class ExplorerJobTests
             line = WaitForLogLine(choice.Item2)
             Assert.True(line.Contains($"-> {choice.Item3}: Kunde 10001 Muster Maschinenbau GmbH: neu: {choice.Item3}"), line)
         Next
-        Dim count = LogLines().Count
+        Dim count = MessengerCalls().Count
         ClickAndAnswer("COIExplorerButtonNewProcess", Answer(Of FrmAskProcessType)(Sub(f) f.buCancel.PerformClick()))
         Threading.Thread.Sleep(500)
-        Assert.Equal(count, LogLines().Count)
+        Assert.Equal(count, MessengerCalls().Count)
     End Sub
 
     ''' <summary>
@@ -135,32 +142,31 @@ Public Class ExplorerJobTests
     End Sub
 
     ''' <summary>
-    ''' CheckDataOkOrder: fehlt eine Empfängeradresse, fragt es mit den gefundenen Adressen nach (Nein
+    ''' CheckDataOkOrder: fehlt die Absenderadresse, fragt es mit den gefundenen Adressen nach (Nein
     ''' ruft nichts auf, Ja ruft mit ihnen auf); ist keine Adresse brauchbar, kommt nur die Meldung.
     ''' </summary>
     <Fact>
     Public Sub CheckDataOkOrder_AddressMissing_AsksToContinue_NoneUsable_OnlyMessage()
-        SelectNewMail("Lieferschein fehlt", "t.berger@muster-maschinenbau.test",
-                      toXml:="<to address=""max.muster@firma.example"" /><to name=""Lager"" address="""" />")
+        SelectNewMail("Lieferschein fehlt", "")
         Dim seen As String = Nothing
         ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f)
                                                         seen = CStr(Field(f, "msgbox_text"))
                                                         Press(f, "No")
                                                     End Sub)
-        Assert.StartsWith(DRARODORGlob.GetResourceString("ui.message.errorOnGetSomeEmailAddresses"), seen)
-        Assert.Contains(DRARODORGlob.GetResourceString("ui.message.errorOnGetSomeRecipientAddresses"), seen)
-        Assert.EndsWith(vbNewLine & "S:t.berger@muster-maschinenbau.test;R:max.muster@firma.example", seen)
+        Assert.Equal(String.Join(vbNewLine & vbNewLine, {"ui.message.errorOnGetSomeEmailAddresses", "ui.message.noSenderAddressFound",
+                                                         "ui.message.continueWithAddresses"}.Select(AddressOf DRARODORGlob.GetResourceString)) &
+                     vbNewLine & "R:max.muster@firma.example", seen)
         Threading.Thread.Sleep(500)
-        Assert.Empty(LogLines().Skip(m_logStart))
+        Assert.Empty(MessengerCalls())
         ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f) Press(f, "Yes"))
-        Assert.Contains("/emailList:S:t.berger@muster-maschinenbau.test;R:max.muster@firma.example ", WaitForLogLine("/info"))
+        Assert.Contains(" /info /emailList:R:max.muster@firma.example ", WaitForLogLine("/info"))
 
         SelectNewMail("Ohne Adressen", "", toXml:="")
         ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f) seen = CStr(Field(f, "msgbox_text")))
         Assert.Equal(String.Join(vbNewLine & vbNewLine, {"ui.message.noEmailAddressesForFurtherHandling", "ui.message.noSenderAddressFound",
                                                          "ui.message.errorOnGetRecipientAddresses"}.Select(AddressOf DRARODORGlob.GetResourceString)), seen)
         Threading.Thread.Sleep(500)
-        Assert.Single(LogLines().Skip(m_logStart))
+        Assert.Single(MessengerCalls())
     End Sub
 
     <Fact>
@@ -174,7 +180,7 @@ Public Class ExplorerJobTests
             Assert.Equal(DRARODORGlob.GetResourceString("ui.message.noEmailSelected"), seen)
         Next
         Threading.Thread.Sleep(500)
-        Assert.Empty(LogLines().Skip(m_logStart))
+        Assert.Empty(MessengerCalls())
     End Sub
 
     <Fact>
@@ -186,7 +192,7 @@ Public Class ExplorerJobTests
         ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f) seen = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
         Assert.Equal(DRARODORGlob.GetResourceString("ui.message.noEmailSelected"), seen)
         Threading.Thread.Sleep(500)
-        Assert.Empty(LogLines().Skip(m_logStart))
+        Assert.Empty(MessengerCalls())
     End Sub
 
     ''' <summary>
@@ -292,22 +298,27 @@ Public Class ExplorerJobTests
         Dim ownIni = Path.Combine(m_fixture.DrarodorFolder, FrmArchiveSettings.constSettingsFileNameEmailAddrOwn)
         Dim notAutoIni = Path.Combine(m_fixture.DrarodorFolder, FrmArchiveSettings.constSettingsFileNameEmailAddrNoAutoDetect)
         File.WriteAllText(ownIni, "max.muster@firma.example")
-        Dim shown As String = Nothing
-        ClickAndAnswer("COIExplorerButtonSettings", Answer(Of FrmSettings)(Sub(f) Field(f, "m_buttonArchiveSettings").PerformClick()),
-            Answer(Of FrmArchiveSettings)(Sub(f)
-                                              shown = f.TbOwnEmailAddresses.Text
-                                              f.TbNotAutoAddresses.Text = "newsletter@stahlhandel-nord.test"
-                                              f.CmdSaveToServer.PerformClick()
-                                              f.TbOwnEmailAddresses.Text = ""
-                                              f.TbNotAutoAddresses.Text = ""
-                                              f.CmdLoadFromServer.PerformClick()
-                                              f.CmdOk.PerformClick()
-                                          End Sub))
-        Assert.Equal("max.muster@firma.example", shown)
-        Dim server = XDocument.Load(Path.Combine(DRARODORGlob.DrarodorApp.DrarodorServerPath.Replace("\", "/"), "WelleRex.Archiv.Server.XML")).Root
-        Assert.Equal("newsletter@stahlhandel-nord.test", server.Element("not_auto_addresses").Value)
-        Assert.Equal("max.muster@firma.example", File.ReadAllText(ownIni))
-        Assert.Equal("newsletter@stahlhandel-nord.test", File.ReadAllText(notAutoIni))
+        Try
+            Dim shown As String = Nothing
+            ClickAndAnswer("COIExplorerButtonSettings", Answer(Of FrmSettings)(Sub(f) Field(f, "m_buttonArchiveSettings").PerformClick()),
+                Answer(Of FrmArchiveSettings)(Sub(f)
+                                                  shown = f.TbOwnEmailAddresses.Text
+                                                  f.TbNotAutoAddresses.Text = "newsletter@stahlhandel-nord.test"
+                                                  f.CmdSaveToServer.PerformClick()
+                                                  f.TbOwnEmailAddresses.Text = ""
+                                                  f.TbNotAutoAddresses.Text = ""
+                                                  f.CmdLoadFromServer.PerformClick()
+                                                  f.CmdOk.PerformClick()
+                                              End Sub))
+            Assert.Equal("max.muster@firma.example", shown)
+            Dim server = XDocument.Load(Path.Combine(DRARODORGlob.DrarodorApp.DrarodorServerPath.Replace("\", "/"), "WelleRex.Archiv.Server.XML")).Root
+            Assert.Equal("newsletter@stahlhandel-nord.test", server.Element("not_auto_addresses").Value)
+            Assert.Equal("max.muster@firma.example", File.ReadAllText(ownIni))
+            Assert.Equal("newsletter@stahlhandel-nord.test", File.ReadAllText(notAutoIni))
+        Finally
+            File.Delete(ownIni)
+            File.Delete(notAutoIni)
+        End Try
     End Sub
     ''' <summary>
     ''' Auftrag mit Positionen aus der PDF-Anlage, Angebot mit Positionen aus dem Mailtext: die
@@ -347,5 +358,37 @@ Public Class ExplorerJobTests
             Answer(Of FrmAskOrderItemsSource)(Sub(f) f.CmdOk.PerformClick()))
         line = WaitForLogLine("/offer")
         Assert.True(line.Contains("Kunde 10001 Muster Maschinenbau GmbH: neu: Angebot, 1 Positionen"), line)
+    End Sub
+
+    ''' <summary>
+    ''' Regeln des Extraktors auf einem Mailtext: Menge vor der Nummer, Menge aus der Zeile davor,
+    ''' eine Nummer ist nicht ihre eigene Menge, Nummer ohne Präfix.
+    ''' </summary>
+    <Fact>
+    Public Sub OrderDataExtractor_Body_FindsArticlesAndQuantities()
+        Dim items = New COAOrderDataExtractor().ExtractOrderItems(
+            "Guten Tag," & vbCrLf & "4 Stk Art.-Nr. FL-5500" & vbCrLf & "3 Stück" & vbCr & "Art.-Nr. AB-100" & vbLf &
+            "Art.-Nr. 4711" & vbCrLf & "12 x SW-M8X40" & vbCrLf & "Mit freundlichen Grüßen")
+        Assert.Equal({"FL-5500", "AB-100", "4711", "SW-M8X40"}, items.Select(Function(i) i.ArticleNumber))
+        Assert.Equal({4.0, 3.0, 0.0, 12.0}, items.Select(Function(i) i.Quantity))
+    End Sub
+
+    ''' <summary>
+    ''' Der Auftragsknopf der Selvora-Variante zeigt sich nur für die Benutzer-Id FSELVORA (die der
+    ''' Messenger aus Stammdaten.xml meldet), gleich welcher Schreibweise.
+    ''' </summary>
+    <Fact>
+    Public Sub SelvoraOrderButton_VisibleOnlyForThatUserId()
+        Dim data = Path.Combine(m_fixture.DrarodorFolder, "StandInData", "Stammdaten.xml")
+        Dim original = File.ReadAllText(data)
+        Try
+            Assert.False(m_fixture.Session.IsVisible("COIExplorerButtonNewOrderPositionsSelvoraWelriRen"))
+            File.WriteAllText(data, original.Replace("BenutzerId=""KWEBER""", "BenutzerId=""fselvora"""))
+            m_fixture.WriteRights(AddInFixture.AllRights)
+            Assert.True(m_fixture.Session.IsVisible("COIExplorerButtonNewOrderPositionsSelvoraWelriRen"))
+        Finally
+            File.WriteAllText(data, original)
+            m_fixture.WriteRights(AddInFixture.AllRights)
+        End Try
     End Sub
 End Class

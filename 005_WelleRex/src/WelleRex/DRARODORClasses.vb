@@ -143,7 +143,7 @@ Public Class COAOrderItemData
     ''' Takes the code that follows an "Art Nr" or "Artikel Nummer" prefix. For example, "Artikel
     ''' Nummer: AB-100" gives "AB-100".
     ''' </summary>
-    Public Shared ReadOnly PrefixedArticleCodeRegex As New Regex("((Art|Artikel)(\.|-|\s*)\s*(Nr|Nummer)\.*:*\s*)(?<artcode>(\w|\/|\\|\.|\-){3,25})", RegexOptions.IgnoreCase)
+    Public Shared ReadOnly PrefixedArticleCodeRegex As New Regex("((Art|Artikel)(\.-|\.|-|\s*)\s*(Nr|Nummer)\.*:*\s*)(?<artcode>(\w|\/|\\|\.|\-){3,25})", RegexOptions.IgnoreCase)
     ''' <summary>
     ''' The last domain part must be 2 to 4 characters long.
     ''' </summary>
