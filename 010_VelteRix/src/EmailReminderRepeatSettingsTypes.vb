@@ -55,12 +55,10 @@ Public Class EmailReminderRepeatSettingsWeekly
 End Class
 
 ''' <summary>
-''' Monatliche Wiederholung alle RepeatMonths Monate: am Tag DayOfTheMonth oder am
-''' WeekOfTheMonth-ten (5 = letzten) Wochentag DayOfTheWeek (1 = Montag … 7 = Sonntag).
+''' Der Tag im Monat, gemeinsam für die monatliche und die jährliche Wiederholung: der Tag
+''' DayOfTheMonth oder der WeekOfTheMonth-te (5 = letzte) Wochentag DayOfTheWeek (1 = Montag … 7 = Sonntag).
 ''' </summary>
-Public Class EmailReminderRepeatSettingsMonthly
-
-    <XmlElement("RepeatMonths")> Public Property RepeatMonths() As Integer = 1
+Public MustInherit Class EmailReminderRepeatSettingsMonthDay
 
     Private m_repeatDayType As EmailReminderMonthDayType = EmailReminderMonthDayType.DayOfMonth
     <XmlIgnore()> Public Property RepeatDayType() As EmailReminderMonthDayType
@@ -83,6 +81,16 @@ Public Class EmailReminderRepeatSettingsMonthly
     <XmlElement("DayOfTheMonth")> Public Property DayOfTheMonth() As Integer = 1
     <XmlElement("WeekOfTheMonth")> Public Property WeekOfTheMonth() As Integer = 1
     <XmlElement("DayOfTheWeek")> Public Property DayOfTheWeek() As Integer = 1
+
+End Class
+
+''' <summary>
+''' Monatliche Wiederholung alle RepeatMonths Monate am Tag der Basisklasse.
+''' </summary>
+Public Class EmailReminderRepeatSettingsMonthly
+    Inherits EmailReminderRepeatSettingsMonthDay
+
+    <XmlElement("RepeatMonths")> Public Property RepeatMonths() As Integer = 1
 
     Public Sub New()
     End Sub
@@ -94,31 +102,10 @@ End Class
 ''' monatlichen Wiederholung.
 ''' </summary>
 Public Class EmailReminderRepeatSettingsYearly
+    Inherits EmailReminderRepeatSettingsMonthDay
 
     <XmlElement("RepeatYears")> Public Property RepeatYears() As Integer = 1
     <XmlElement("Month")> Public Property Month() As Integer = 1
-
-    Private m_repeatDayType As EmailReminderMonthDayType = EmailReminderMonthDayType.DayOfMonth
-    <XmlIgnore()> Public Property RepeatDayType() As EmailReminderMonthDayType
-        Get
-            Return Me.m_repeatDayType
-        End Get
-        Set(ByVal value As EmailReminderMonthDayType)
-            Me.m_repeatDayType = value
-        End Set
-    End Property
-    <XmlElement("RepeatDayType")> Public Property RepeatDayTypeInt() As Integer
-        Get
-            Return Me.m_repeatDayType
-        End Get
-        Set(ByVal value As Integer)
-            Me.m_repeatDayType = DirectCast(value, EmailReminderMonthDayType)
-        End Set
-    End Property
-
-    <XmlElement("DayOfTheMonth")> Public Property DayOfTheMonth() As Integer = 1
-    <XmlElement("WeekOfTheMonth")> Public Property WeekOfTheMonth() As Integer = 1
-    <XmlElement("DayOfTheWeek")> Public Property DayOfTheWeek() As Integer = 1
 
     Public Sub New()
     End Sub

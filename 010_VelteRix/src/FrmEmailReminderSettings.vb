@@ -310,20 +310,12 @@ Public Class FrmEmailReminderSettings
                         Next
                     End With
                 Case EmailReminderRepeatType.Monthly
-                    With repeatSettingsSet.RepeatSettingsMonthly
-                        m_seRepeatEvery.Value = .RepeatMonths
-                        m_seDayOfTheMonth.Value = .DayOfTheMonth
-                        SelectValue(m_cbWeekOfTheMonth, Math.Min(5, .WeekOfTheMonth))
-                        SelectValue(m_cbDayOfTheWeek, .DayOfTheWeek)
-                    End With
+                    m_seRepeatEvery.Value = repeatSettingsSet.RepeatSettingsMonthly.RepeatMonths
+                    ShowMonthDay(repeatSettingsSet.RepeatSettingsMonthly)
                 Case EmailReminderRepeatType.Yearly
-                    With repeatSettingsSet.RepeatSettingsYearly
-                        m_seRepeatEvery.Value = .RepeatYears
-                        SelectValue(m_cbMonth, .Month)
-                        m_seDayOfTheMonth.Value = .DayOfTheMonth
-                        SelectValue(m_cbWeekOfTheMonth, Math.Min(5, .WeekOfTheMonth))
-                        SelectValue(m_cbDayOfTheWeek, .DayOfTheWeek)
-                    End With
+                    m_seRepeatEvery.Value = repeatSettingsSet.RepeatSettingsYearly.RepeatYears
+                    SelectValue(m_cbMonth, repeatSettingsSet.RepeatSettingsYearly.Month)
+                    ShowMonthDay(repeatSettingsSet.RepeatSettingsYearly)
             End Select
         End If
 
@@ -414,6 +406,12 @@ Public Class FrmEmailReminderSettings
         End Select
         Return Nothing
     End Function
+
+    Private Sub ShowMonthDay(monthDaySet As EmailReminderRepeatSettingsMonthDay)
+        m_seDayOfTheMonth.Value = monthDaySet.DayOfTheMonth
+        SelectValue(m_cbWeekOfTheMonth, Math.Min(5, monthDaySet.WeekOfTheMonth))
+        SelectValue(m_cbDayOfTheWeek, monthDaySet.DayOfTheWeek)
+    End Sub
 
     Private Sub ShowMessage(resourceSet As EmailReminderLanguageResource)
         MsgBox(m_languageHelper.GetResource(resourceSet), MsgBoxStyle.Information, m_languageHelper.GetResource(EmailReminderLanguageResource.FrmEmailReminderSettings_Header))

@@ -198,6 +198,17 @@ namespace DevExpress.XtraEditors.Repository
           : Appearance.TextOptions.HAlignment == HorzAlignment.Center ? HorizontalAlignment.Center : HorizontalAlignment.Left;
       }
     }
+
+    /// <summary>Date and time editors: a custom display format, else the edit mask, becomes the picker's custom format.</summary>
+    internal void ApplyPickerFormat(DateTimePicker picker)
+    {
+      var format = DisplayFormat.FormatType == FormatType.Custom && DisplayFormat.FormatString.Length > 0 ? DisplayFormat.FormatString : Mask.EditMask;
+      if (!string.IsNullOrEmpty(format))
+      {
+        picker.Format = DateTimePickerFormat.Custom;
+        picker.CustomFormat = format;
+      }
+    }
   }
 
   public class RepositoryItemComboBox : RepositoryItemTextEdit
@@ -259,12 +270,7 @@ namespace DevExpress.XtraEditors.Repository
       base.Apply();
       var picker = (DateTimePicker)Owner;
       picker.ShowCheckBox = m_showClear;
-      var format = DisplayFormat.FormatType == FormatType.Custom && DisplayFormat.FormatString.Length > 0 ? DisplayFormat.FormatString : Mask.EditMask;
-      if (!string.IsNullOrEmpty(format))
-      {
-        picker.Format = DateTimePickerFormat.Custom;
-        picker.CustomFormat = format;
-      }
+      ApplyPickerFormat(picker);
     }
   }
 
@@ -281,12 +287,7 @@ namespace DevExpress.XtraEditors.Repository
       base.Apply();
       var picker = (DateTimePicker)Owner;
       picker.ShowUpDown = m_timeEditStyle == TimeEditStyle.SpinButtons;
-      var format = DisplayFormat.FormatType == FormatType.Custom && DisplayFormat.FormatString.Length > 0 ? DisplayFormat.FormatString : Mask.EditMask;
-      if (!string.IsNullOrEmpty(format))
-      {
-        picker.Format = DateTimePickerFormat.Custom;
-        picker.CustomFormat = format;
-      }
+      ApplyPickerFormat(picker);
     }
   }
 

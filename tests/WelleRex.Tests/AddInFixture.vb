@@ -71,6 +71,14 @@ Public Class AddInFixture
         If DRARODORGlob.IsInitalized Then Call New DRARODORInstallationChecker().CheckInstallation()
     End Sub
 
+    ''' <summary>
+    ''' Die Zeilen von StandInData/log.txt: jeder Aufruf des DRARODOR-Stand-ins mit seinem Ergebnis.
+    ''' </summary>
+    Public Function LogLines() As List(Of String)
+        Dim log = Path.Combine(DrarodorFolder, "StandInData", "log.txt")
+        Return If(File.Exists(log), File.ReadAllLines(log).ToList(), New List(Of String))
+    End Function
+
     Public Shared Function RepoRoot() As String
         Dim dir = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(dir, "DRARODOR.slnx"))

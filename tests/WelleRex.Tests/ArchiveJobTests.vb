@@ -68,7 +68,7 @@ Public Class ArchiveJobTests
     ''' <summary>
     ''' Wartet wie Outlook mit DoEvents, bis check zutrifft (höchstens seconds Sekunden).
     ''' </summary>
-    Friend Shared Function WaitFor(check As Func(Of Boolean), seconds As Integer) As Boolean
+    Friend Shared Function WaitFor(check As Func(Of Boolean), Optional seconds As Integer = 30) As Boolean
         Dim until = Date.Now.AddSeconds(seconds)
         Do Until check()
             If Date.Now > until Then Return False

@@ -67,21 +67,6 @@ Public Class EmailReminderJobTests
         Return m_app.ActiveExplorer.Selection
     End Function
 
-    ''' <summary>
-    ''' Führt action aus, sobald ein Formular vom Typ T (außer except) sichtbar ist (für modale Dialoge).
-    ''' </summary>
-    Private Shared Sub WhenShown(Of T As Form)(action As Action(Of T), Optional except As Form = Nothing)
-        Dim timer As New Timer With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   Dim form = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f IsNot except)
-                                   If form IsNot Nothing AndAlso form.Visible Then
-                                       timer.Stop()
-                                       action(form)
-                                   End If
-                               End Sub
-        timer.Start()
-    End Sub
-
     Private Shared Function Controls(Of T As Control)(parent As Control) As List(Of T)
         Dim result As New List(Of T)
         For Each child As Control In parent.Controls
@@ -161,7 +146,7 @@ Public Class EmailReminderJobTests
         mail.Move(m_app.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox))
         mail = FolderMails(Outlook.OlDefaultFolders.olFolderInbox).Single
 
-        WhenShown(Of VelteRix.FrmEmailReminderSettings)(Sub(form)
+        ArchiveJobTests.WhenShown(Of VelteRix.FrmEmailReminderSettings)(Sub(form)
                                                             Dim recipient = Controls(Of DRARODORDevExComboBox)(form).Single(Function(c) Not TypeOf c Is DRARODORDevExComboBoxList)
                                                             recipient.Text = "Chef@Firma.de"
                                                             CType(form.AcceptButton, Button).PerformClick()
@@ -184,7 +169,7 @@ Public Class EmailReminderJobTests
         mail.Move(m_app.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox))
         mail = FolderMails(Outlook.OlDefaultFolders.olFolderInbox).Single
 
-        WhenShown(Of VelteRix.FrmEmailReminderOverview)(Sub(form)
+        ArchiveJobTests.WhenShown(Of VelteRix.FrmEmailReminderOverview)(Sub(form)
                                                             ' Die Übersicht ist die Liste mit dem einen Reminder; die Vorschau ist noch leer.
                                                             Controls(Of DRARODORDevExImageListBox)(form).Single(Function(l) l.ItemCount = 1).SelectedIndex = 0
                                                             Controls(Of DRARODORDevExButton)(form).Single(Function(b) b.Text = "FrmEmailReminderOverview_ButtonTake").PerformClick()
@@ -213,7 +198,7 @@ Public Class EmailReminderJobTests
             preview.SelectedIndex = 0
             Assert.Contains("Text zu Eigener Reminder", Controls(Of TextBox)(form).Single(Function(t) t.ReadOnly AndAlso t.Multiline).Text)
 
-            WhenShown(Of VelteRix.FrmEmailReminderSettings)(Sub(settingsForm)
+            ArchiveJobTests.WhenShown(Of VelteRix.FrmEmailReminderSettings)(Sub(settingsForm)
                                                                 Controls(Of DRARODORDevExMemoEdit)(settingsForm).Single.Text = "Geändert"
                                                                 CType(settingsForm.AcceptButton, Button).PerformClick()
                                                             End Sub)
@@ -224,7 +209,7 @@ Public Class EmailReminderJobTests
 
             overview.SelectedIndex = 0
             ' Die Rückfrage (Ja/Nein) mit Ja bestätigen: Ja ist der erste Knopf.
-            WhenShown(Of Form)(Sub(box) box.Controls.OfType(Of Button).First.PerformClick(), form)
+            ArchiveJobTests.WhenShown(Of Form)(Sub(box) box.Controls.OfType(Of Button).First.PerformClick(), Function(f) f IsNot form)
             Controls(Of DRARODORDevExButton)(form).Single(Function(b) b.Text = "FrmEmailReminderOverview_ButtonDelete").PerformClick()
             PumpUntil(Function() Not progress.Visible)
             Assert.Equal("Fremder Reminder", Reminders().Single.Settings.EmailSubject)

@@ -16,7 +16,7 @@ Public Class ExplorerJobTests
     Public Sub New(fixture As AddInFixture)
         m_fixture = fixture
         Environment.SetEnvironmentVariable("DRARODOR_STANDIN_NOUI", "1")
-        m_logStart = LogLines().Count
+        m_logStart = m_fixture.LogLines().Count
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -26,22 +26,17 @@ Public Class ExplorerJobTests
         Next
     End Sub
 
-    Private Function LogLines() As List(Of String)
-        Dim log = Path.Combine(m_fixture.DrarodorFolder, "StandInData", "log.txt")
-        Return If(File.Exists(log), File.ReadAllLines(log).ToList(), New List(Of String))
-    End Function
-
     ''' <summary>
     ''' Aufrufe des Messengers seit Testbeginn (ohne den Mail-Job, den der Start-Timer einmal ruft).
     ''' </summary>
     Private Function MessengerCalls() As List(Of String)
-        Return LogLines().Skip(m_logStart).Where(Function(l) l.Contains(" DRARODORMessageVonEmail ")).ToList()
+        Return m_fixture.LogLines().Skip(m_logStart).Where(Function(l) l.Contains(" DRARODORMessageVonEmail ")).ToList()
     End Function
 
     Private Function WaitForLogLine(command As String) As String
         Dim until = Date.Now.AddSeconds(30)
         Do
-            Dim line = LogLines().Skip(m_logStart).FirstOrDefault(Function(l) l.Contains(" " & command & " "))
+            Dim line = m_fixture.LogLines().Skip(m_logStart).FirstOrDefault(Function(l) l.Contains(" " & command & " "))
             If line IsNot Nothing OrElse Date.Now > until Then Return line
             Threading.Thread.Sleep(100)
         Loop
@@ -150,7 +145,7 @@ Public Class ExplorerJobTests
         SelectNewMail("Lieferschein fehlt", "")
         Dim seen As String = Nothing
         ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f)
-                                                        seen = CStr(Field(f, "msgbox_text"))
+                                                        seen = ArchiveJobTests.MessageText(f)
                                                         Press(f, "No")
                                                     End Sub)
         Assert.Equal(String.Join(vbNewLine & vbNewLine, {"ui.message.errorOnGetSomeEmailAddresses", "ui.message.noSenderAddressFound",
@@ -162,7 +157,7 @@ Public Class ExplorerJobTests
         Assert.Contains(" /info /emailList:R:max.muster@firma.example ", WaitForLogLine("/info"))
 
         SelectNewMail("Ohne Adressen", "", toXml:="")
-        ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f) seen = CStr(Field(f, "msgbox_text")))
+        ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f) seen = ArchiveJobTests.MessageText(f))
         Assert.Equal(String.Join(vbNewLine & vbNewLine, {"ui.message.noEmailAddressesForFurtherHandling", "ui.message.noSenderAddressFound",
                                                          "ui.message.errorOnGetRecipientAddresses"}.Select(AddressOf DRARODORGlob.GetResourceString)), seen)
         Threading.Thread.Sleep(500)
@@ -176,7 +171,7 @@ Public Class ExplorerJobTests
         session.Select(first, SelectNewMail("Sammelbestellung Teil 2", "t.berger@muster-maschinenbau.test"))
         For Each id In {"COIExplorerButtonShowArchive", "COIExplorerButtonNewProcess", "COIExplorerButtonOpenPrint"}
             Dim seen As String = Nothing
-            ClickAndAnswer(id, Sub(f) seen = CStr(Field(f, "msgbox_text")))
+            ClickAndAnswer(id, Sub(f) seen = ArchiveJobTests.MessageText(f))
             Assert.Equal(DRARODORGlob.GetResourceString("ui.message.noEmailSelected"), seen)
         Next
         Threading.Thread.Sleep(500)
@@ -188,8 +183,7 @@ Public Class ExplorerJobTests
         Dim session = m_fixture.Session
         session.Select(New Outlook.MailItem() {})
         Dim seen As String = Nothing
-        ' Mono zeichnet den Meldungstext selbst; er steht im Feld msgbox_text der MessageBoxForm.
-        ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f) seen = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+        ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f) seen = ArchiveJobTests.MessageText(f))
         Assert.Equal(DRARODORGlob.GetResourceString("ui.message.noEmailSelected"), seen)
         Threading.Thread.Sleep(500)
         Assert.Empty(MessengerCalls())

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Runtime.InteropServices
 Imports OfficeHost
 Imports Word = Microsoft.Office.Interop.Word
@@ -22,7 +21,7 @@ Partial Public Class WriteTabJobTests
         m_fixture = fixture
         m_session = fixture.Session
         Environment.SetEnvironmentVariable("DRARODOR_STANDIN_NOUI", "1")
-        m_logStart = LogLines().Count
+        m_logStart = m_fixture.LogLines().Count
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -66,23 +65,8 @@ Partial Public Class WriteTabJobTests
         ribbon.OnAction(control, insp)
     End Sub
 
-    Private Function LogLines() As List(Of String)
-        Dim log = Path.Combine(m_fixture.DrarodorFolder, "StandInData", "log.txt")
-        Return If(File.Exists(log), File.ReadAllLines(log).ToList(), New List(Of String))
-    End Function
-
     Private Function NewLogLines() As List(Of String)
-        Return LogLines().Skip(m_logStart).ToList()
-    End Function
-
-    Private Shared Function WaitFor(check As Func(Of Boolean), Optional seconds As Integer = 30) As Boolean
-        Dim until = Date.Now.AddSeconds(seconds)
-        Do Until check()
-            If Date.Now > until Then Return False
-            Application.DoEvents()
-            Threading.Thread.Sleep(100)
-        Loop
-        Return True
+        Return m_fixture.LogLines().Skip(m_logStart).ToList()
     End Function
 
     ' Gesendete Elemente samt Unterordnern (die Archivierung beim Senden legt dort ab).
@@ -117,7 +101,7 @@ Partial Public Class WriteTabJobTests
 
         Public Function Message(button As String) As Dialogs
             m_steps.Enqueue((AddressOf IsMessage, Sub(f)
-                                                      Seen.Add(Text(f))
+                                                      Seen.Add(ArchiveJobTests.MessageText(f))
                                                       Press(f, button)
                                                   End Sub))
             Return Me
@@ -165,20 +149,13 @@ Partial Public Class WriteTabJobTests
             ElseIf open.Any(AddressOf IsMessage) Then
                 form = open.First(AddressOf IsMessage)
                 m_done.Add(form)
-                Seen.Add("Unerwartet: " & Text(form))
+                Seen.Add("Unerwartet: " & ArchiveJobTests.MessageText(form))
                 form.BeginInvoke(Sub() Press(form, All(form).OfType(Of Button).First().Text))
             End If
         End Sub
 
         Private Shared Function IsMessage(f As Form) As Boolean
             Return f.GetType().Name = "MessageBoxForm"
-        End Function
-
-        ''' <summary>
-        ''' Mono zeichnet den Meldungstext selbst (kein Label), er steht im Feld msgbox_text.
-        ''' </summary>
-        Private Shared Function Text(f As Form) As String
-            Return CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
         End Function
 
         Private Shared Sub Press(f As Form, button As String)
@@ -199,7 +176,7 @@ Partial Public Class WriteTabJobTests
         Environment.SetEnvironmentVariable("DRARODOR_STANDIN_CHOICE", "Jens Petersen;Farbenwerk Süd GmbH")
         Dim insp = NewMail("Anfrage Flanschlager 55 mm", "<html><body><p>bitte senden Sie uns ein Angebot.</p></body></html>")
         Click("COIWriteButtonInquirySelectSupplier", insp)
-        Assert.True(WaitFor(Function() NewLogLines().Any(Function(l) l.Contains("DRARODORAnfrageEmailRecipients.xml:"))))
+        Assert.True(ArchiveJobTests.WaitFor(Function() NewLogLines().Any(Function(l) l.Contains("DRARODORAnfrageEmailRecipients.xml:"))))
 
         Dim listed As List(Of String) = Nothing
         Dim dialogs = New Dialogs().Answer(Of FrmEmailRecipients)(Sub(f)
@@ -220,7 +197,7 @@ Partial Public Class WriteTabJobTests
         Assert.True(insp.IsClosed)
         Assert.False(DRARODORGlob.ArchivHandlingData.MultiSendOn)
         ' m_ArchiveTimer archiviert die Dateien nach und legt beide Mails zurück nach "Gesendete Elemente".
-        Assert.True(WaitFor(Function() SentMails("Anfrage Flanschlager 55 mm").Where(Function(m) CType(m.Parent, Outlook.MAPIFolder).Name = "Sent Items").Count = 2))
+        Assert.True(ArchiveJobTests.WaitFor(Function() SentMails("Anfrage Flanschlager 55 mm").Where(Function(m) CType(m.Parent, Outlook.MAPIFolder).Name = "Sent Items").Count = 2))
         Assert.Equal(2, NewLogLines().Where(Function(l) l.Contains("""Anfrage Flanschlager 55 mm"": Lieferant") AndAlso l.Contains(" archiviert")).Count)
     End Sub
 
@@ -296,7 +273,7 @@ Partial Public Class WriteTabJobTests
                                                            f.CmdOk.PerformClick()
                                                        End Sub).Run(Sub() m_session.Open(mail))
         Assert.Equal({"Hallo Anna", "Liebe Frau Berg"}, offered)
-        Assert.True(WaitFor(Function() mail.Body.StartsWith("Hallo"), 10))
+        Assert.True(ArchiveJobTests.WaitFor(Function() mail.Body.StartsWith("Hallo"), 10))
         Assert.Equal("Hallo Anna" & vbCrLf & "anbei die Unterlagen.", mail.Body)
         Assert.DoesNotContain(mail.ItemProperties.Cast(Of Outlook.ItemProperty), Function(p) p.Name = "DRARODOR.Salutations")
     End Sub
@@ -338,7 +315,7 @@ Partial Public Class WriteTabJobTests
         Dim expected = {"/open_folder_customer /emailList:t.berger@muster-maschinenbau.test -> Kundenordner: Kunde 10001 Muster Maschinenbau GmbH: Ordner",
                         "/open_folder_supplier /emailList:j.petersen@stahlhandel-nord.test -> Lieferantenordner: Lieferant 70001 Stahlhandel Nord GmbH: Ordner",
                         "/open_folder_order /email_data:"}
-        Assert.True(WaitFor(Function() expected.All(Function(e) NewLogLines().Any(Function(l) l.Contains(e)))), String.Join(vbLf, NewLogLines()))
+        Assert.True(ArchiveJobTests.WaitFor(Function() expected.All(Function(e) NewLogLines().Any(Function(l) l.Contains(e)))), String.Join(vbLf, NewLogLines()))
         Assert.Contains("-> Auftragsordner: Auftrag A-2026-1001: Ordner", NewLogLines().First(Function(l) l.Contains(expected(2))))
     End Sub
 

@@ -11,7 +11,7 @@ Partial Public Class WriteTabJobTests
         Environment.SetEnvironmentVariable("DRARODOR_STANDIN_CHOICE", "-1")
         Dim insp = NewMail("Anfrage Regeln", "<html><body>Text</body></html>")
         Click("COIWriteButtonInquirySelectSupplier", insp)
-        Assert.True(WaitFor(Function() NewLogLines().Any(Function(l) l.Contains("Auswahl abgebrochen"))))
+        Assert.True(ArchiveJobTests.WaitFor(Function() NewLogLines().Any(Function(l) l.Contains("Auswahl abgebrochen"))))
         ' Die Datei, wie das ERP sie schreibt: ein Ansprechpartner ohne Adresse, ein Lieferant ohne Adresse.
         Dim recipients = Path.Combine(m_fixture.DrarodorFolder, "Temp", "DRARODORAnfrageEmailRecipients.xml")
         File.WriteAllText(recipients, "<?xml version=""1.0""?><!-- Auswahl --><inquiry_recipients>" &
