@@ -40,6 +40,7 @@ namespace Microsoft.Office.Interop.Outlook
     public delegate void ExplorerEvents_10_SelectionChangeEventHandler();
     public delegate void InspectorEvents_10_ActivateEventHandler();
     public delegate void ItemsEvents_ItemAddEventHandler(object Item);
+    public delegate void ItemsEvents_ItemRemoveEventHandler();
 
     /// <summary>Outlook's application object on a MailStore folder.</summary>
     public class Application

@@ -75,6 +75,9 @@ namespace Microsoft.Office.Interop.Outlook
 
         public event ItemsEvents_ItemAddEventHandler ItemAdd;
         internal void RaiseItemAdd(MailItem item) => ItemAdd?.Invoke(item);
+        /// <summary>Raised after a mail left the folder (moved or deleted).</summary>
+        public event ItemsEvents_ItemRemoveEventHandler ItemRemove;
+        internal void RaiseItemRemove() => ItemRemove?.Invoke();
 
         private List<MailItem> List
         {
@@ -277,11 +280,13 @@ namespace Microsoft.Office.Interop.Outlook
         public object Move(MAPIFolder DestFldr)
         {
             var store = Application.Store;
+            MAPIFolder source = null;
             lock (store.Sync)
             {
                 if (_folder == null) { _newFolder = DestFldr; Save(); return this; }
                 if (_folder == DestFldr) return this;
                 if (!Saved) Save();
+                source = _folder;
                 var oldMail = _folder.MailPath(EntryID);
                 var oldFiles = Path.Combine(_folder.DirectoryPath, EntryID + MailStore.FilesExt);
                 var id = File.Exists(DestFldr.MailPath(EntryID)) ? Guid.NewGuid().ToString("N").ToUpperInvariant() : EntryID;
@@ -292,6 +297,7 @@ namespace Microsoft.Office.Interop.Outlook
                 EntryID = id;
                 store.Remember(this);
             }
+            source?.Items.RaiseItemRemove();
             DestFldr.Items.RaiseItemAdd(this);
             return this;
         }
@@ -323,6 +329,7 @@ namespace Microsoft.Office.Interop.Outlook
                 Application.Store.Forget(EntryID);
                 _folder = null;
             }
+            deleted.Items.RaiseItemRemove();
         }
 
         /// <summary>olMSG/olTemplate: the store's mail format in one file; olHTML: the HTML body with a header; olTXT: text.</summary>

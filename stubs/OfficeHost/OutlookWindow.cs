@@ -62,7 +62,6 @@ namespace OfficeHost
             _list.MouseUp += (s, e) => { if (e.Button == MouseButtons.Right) ShowContextMenu(e.Location); };
             explorer.SelectionChange += () => UI(SyncFromExplorer);
             session.Application.Inspectors.DisplayRequested += (s, insp) => UI(() => ShowInspector(insp));
-            session.QuitRequested += (s, e) => UI(Close);
             Activated += (s, e) => { explorer.Activate(); };
             FormClosing += (s, e) =>
             {
@@ -131,9 +130,10 @@ namespace OfficeHost
                 _tree.EndUpdate();
                 if (_watched != current.Items)
                 {
-                    if (_watched != null) _watched.ItemAdd -= OnItemAdd;
+                    if (_watched != null) { _watched.ItemAdd -= OnItemAdd; _watched.ItemRemove -= OnItemRemove; }
                     _watched = current.Items;
                     _watched.ItemAdd += OnItemAdd;
+                    _watched.ItemRemove += OnItemRemove;
                 }
                 var selected = _session.Explorer.Selection.Cast<object>().ToList();
                 _list.BeginUpdate();
@@ -157,6 +157,7 @@ namespace OfficeHost
             => _session.Application.Session.Accounts.Cast<Outlook.Account>().Any(a => string.Equals(a.SmtpAddress, m.SenderEmailAddress, StringComparison.OrdinalIgnoreCase));
 
         private void OnItemAdd(object item) => UI(RefreshAll);
+        private void OnItemRemove() => UI(RefreshAll);
 
         private void SyncFromExplorer()
         {

@@ -6,7 +6,9 @@
 //   set <to|cc|bcc|subject|body|attach> <value>   Outlook: a field of the active inspector (\n in body = new line)
 //   caret <position>           caret in the active inspector's body or the Word document
 //   type <text>                types at the caret
-//   click <controlId>          Ribbon XML control (onAction), or a designer button as <Button> or <Ribbon>.<Button>
+//   click <controlId>          Ribbon XML control (onAction), or a designer button as <Button> or <Ribbon>.<Button>;
+//                              nothing but a log line when the control (its group, menu or tab) is hidden or disabled
+//   press <text|name>          a button of the open modal dialog (the steps after one that opens a dialog run while it is open)
 //   send | save | close        Outlook: active inspector; save also saves the Word document
 //   wait <milliseconds>        pause
 //   quit                       end the host
@@ -33,18 +35,39 @@ namespace OfficeHost
             _timer.Tick += (s, e) => Next();
         }
 
+        private int _running;
+
         internal void Start() => _timer.Start();
+
+        private static Form Dialog() => Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible);
 
         private void Next()
         {
+            // The timer ticks on while a step runs; the next step starts then only inside a modal dialog's loop.
+            if (_running > 0 && Dialog() == null) return;
             _timer.Stop();
             _timer.Interval = 500;
             if (_steps.Count == 0 || _main.IsDisposed) return;
             var line = _steps.Dequeue();
-            Log.Info("script: " + line);
-            try { Run(line); }
-            catch (Exception ex) { Log.Error("script step '" + line + "'", ex); }
-            if (!_main.IsDisposed) _timer.Start();
+            _running++;
+            // Run outside of Tick: Mono fires no Tick while the timer's Tick handler still runs (a dialog's loop).
+            _main.BeginInvoke(new Action(() =>
+            {
+                Log.Info("script: " + line);
+                try { Run(line); }
+                catch (Exception ex) { Log.Error("script step '" + line + "'", ex); }
+                finally { _running--; }
+            }));
+            _timer.Start();
+        }
+
+        private static void Press(string text)
+        {
+            var dialog = Dialog() ?? throw new InvalidOperationException("No dialog open");
+            IEnumerable<Control> All(Control c) => c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x)));
+            var button = All(dialog).OfType<Button>().FirstOrDefault(b => b.Name == text || b.Text.Replace("&", "") == text)
+                ?? throw new ArgumentException("No button " + text + " in " + dialog.Text);
+            button.PerformClick();
         }
 
         private InspectorWindow ActiveInspector()
@@ -76,6 +99,7 @@ namespace OfficeHost
                     if (outlook != null) ActiveInspector().TypeText(arg); else ((WordWindow)_main).TypeText(arg);
                     break;
                 case "click": Click(arg); break;
+                case "press": Press(arg); break;
                 case "send": ActiveInspector().Send(); break;
                 case "save":
                     if (outlook != null) ((Outlook.MailItem)outlook.Application.ActiveInspector().CurrentItem).Save(); else ((WordWindow)_main).Save();

@@ -91,8 +91,15 @@ namespace OfficeHost
             return (cb, c, context ?? ctx);
         }
 
-        /// <summary>Runs onAction of a Ribbon XML control; context defaults to the window the control is shown in.</summary>
-        public void Click(string controlId, object context = null) { var (cb, c, ctx) = Resolve(controlId, context); cb.OnAction(c, ctx); }
+        /// <summary>Runs onAction of a Ribbon XML control; context defaults to the window the control is shown in. As in
+        /// Office, a control that is not visible or not enabled there, or whose group, menu or tab is not, is not run.</summary>
+        public void Click(string controlId, object context = null)
+        {
+            var (cb, c, ctx) = Resolve(controlId, context);
+            for (var x = c; x != null; x = x.Parent)
+                if (!cb.IsVisible(x, ctx) || !cb.IsEnabled(x, ctx)) { Log.Info("not clicked, hidden or disabled: " + x); return; }
+            cb.OnAction(c, ctx);
+        }
         /// <summary>Asks getVisible (or the visible attribute).</summary>
         public bool IsVisible(string controlId, object context = null) { var (cb, c, ctx) = Resolve(controlId, context); return cb.IsVisible(c, ctx); }
         /// <summary>Asks getEnabled (or the enabled attribute).</summary>
@@ -105,13 +112,16 @@ namespace OfficeHost
             => DesignerRibbons.FirstOrDefault(r => r.Name == ribbonNameOrType || r.GetType().Name == ribbonNameOrType || r.GetType().FullName == ribbonNameOrType)
                ?? throw new ArgumentException("No designer ribbon " + ribbonNameOrType);
 
-        /// <summary>Raises Click of a designer ribbon button (by its Name), with the ribbon's Context set to context if given.</summary>
+        /// <summary>Raises Click of a designer ribbon button (by its Name), with the ribbon's Context set to context if given;
+        /// not when the button, its group or its tab is not visible or not enabled.</summary>
         public void ClickRibbonButton(string ribbonNameOrType, string buttonName, object context = null)
         {
             var ribbon = DesignerRibbon(ribbonNameOrType);
             if (context != null) ribbon.Context = context;
             var button = ribbon.AllControls().OfType<RibbonButton>().FirstOrDefault(b => b.Name == buttonName)
                 ?? throw new ArgumentException("No button " + buttonName + " on " + ribbonNameOrType);
+            for (RibbonComponent x = button; x is RibbonControl c; x = x.Parent)
+                if (!c.Visible || !c.Enabled) { Log.Info("not clicked, hidden or disabled: " + c.Name); return; }
             AddInLoader.Invoke(() => { button.PerformClick(); return null; });
         }
 

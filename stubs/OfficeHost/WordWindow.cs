@@ -26,7 +26,6 @@ namespace OfficeHost
             Controls.Add(bar);
             _binding = new DocumentBinding(_text, session.Document);
             ribbon.Rebuild();
-            session.QuitRequested += (s, e) => { if (InvokeRequired) BeginInvoke(new Action(Close)); else Close(); };
             FormClosing += (s, e) => Log.Try("Shutdown", () => { session.Shutdown(); return 0; }, 0);
         }
 

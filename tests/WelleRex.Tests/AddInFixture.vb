@@ -87,7 +87,7 @@ Public Class AddInFixture
         Return dir
     End Function
 
-    Private Shared Sub CopyFolder(source As String, target As String)
+    Friend Shared Sub CopyFolder(source As String, target As String)
         Directory.CreateDirectory(target)
         For Each f In Directory.GetFiles(source)
             File.Copy(f, Path.Combine(target, Path.GetFileName(f)), True)
