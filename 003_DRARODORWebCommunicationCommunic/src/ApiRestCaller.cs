@@ -192,7 +192,7 @@ namespace DRARODOR.WebCommunication.Communicator
                         {
                             this.WriteLogInformation("ApiRestCaller.DoApiRestCall Get ausführen.");
                             callResultData.TransferDate = DateTime.Now;
-                            var response = this.m_httpClient.GetAsync(callData.RelativeAddress).Result;
+                            var response = this.m_httpClient.GetAsync(callData.RelativeAddress).GetAwaiter().GetResult();
 
                             if (response != null)
                             {
@@ -256,7 +256,7 @@ namespace DRARODOR.WebCommunication.Communicator
                         {
                             this.WriteLogInformation("ApiRestCaller.DoApiRestCall Post ausführen.");
                             callResultData.TransferDate = DateTime.Now;
-                            var response = this.m_httpClient.PostAsync(callData.RelativeAddress, callData.HttpContent).Result; // Result wait auf die Ausführung.
+                            var response = this.m_httpClient.PostAsync(callData.RelativeAddress, callData.HttpContent).GetAwaiter().GetResult(); // Result wait auf die Ausführung.
 
                             if (response != null)
                             {

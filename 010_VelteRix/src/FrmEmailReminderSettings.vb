@@ -359,19 +359,24 @@ Public Class FrmEmailReminderSettings
         Dim repeatType As EmailReminderRepeatType = SelectedValue(m_cbRepeatType)
         Dim dayType As Integer = SelectedValue(m_cbDayType)
         Dim withMonthDay As Boolean = (repeatType = EmailReminderRepeatType.Monthly Or repeatType = EmailReminderRepeatType.Yearly)
+        ' Visible eines Felds liefert False, solange das Formular nicht angezeigt ist: daher jede
+        ' Bedingung einmal berechnen und nicht von einem Feld auf das andere übertragen.
+        Dim withRepeat As Boolean = repeatType <> EmailReminderRepeatType.NoRepeat
+        Dim withRepeatEvery As Boolean = withRepeat And Not (repeatType = EmailReminderRepeatType.Daily And dayType = EmailReminderRepeatDayType.AllWorkDays)
+        Dim withWeekOfTheMonth As Boolean = withMonthDay And dayType = EmailReminderMonthDayType.DayOfWeek
 
-        m_lblRepeatEvery.Visible = repeatType <> EmailReminderRepeatType.NoRepeat
-        m_seRepeatEvery.Visible = repeatType <> EmailReminderRepeatType.NoRepeat And Not (repeatType = EmailReminderRepeatType.Daily And dayType = EmailReminderRepeatDayType.AllWorkDays)
-        m_lblRepeatUnit.Visible = m_seRepeatEvery.Visible
+        m_lblRepeatEvery.Visible = withRepeat
+        m_seRepeatEvery.Visible = withRepeatEvery
+        m_lblRepeatUnit.Visible = withRepeatEvery
         m_lblRepeatUnit.Text = m_emailReminderSettingsHandling.GetRepeatTypeInfo(repeatType)
         m_cbMonth.Visible = repeatType = EmailReminderRepeatType.Yearly
         m_cbDayType.Visible = repeatType = EmailReminderRepeatType.Daily Or withMonthDay
         m_seDayOfTheMonth.Visible = withMonthDay And dayType = EmailReminderMonthDayType.DayOfMonth
-        m_cbWeekOfTheMonth.Visible = withMonthDay And dayType = EmailReminderMonthDayType.DayOfWeek
-        m_cbDayOfTheWeek.Visible = m_cbWeekOfTheMonth.Visible
+        m_cbWeekOfTheMonth.Visible = withWeekOfTheMonth
+        m_cbDayOfTheWeek.Visible = withWeekOfTheMonth
         m_tlpWeekdays.Visible = repeatType = EmailReminderRepeatType.Weekly
-        m_lblRepeatEndDate.Visible = repeatType <> EmailReminderRepeatType.NoRepeat
-        m_deRepeatEndDate.Visible = m_lblRepeatEndDate.Visible
+        m_lblRepeatEndDate.Visible = withRepeat
+        m_deRepeatEndDate.Visible = withRepeat
     End Sub
 
     ''' <summary>

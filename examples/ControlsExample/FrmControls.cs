@@ -290,6 +290,8 @@ namespace ControlsExample
       Control browser;
       try
       {
+        // Mono has no browser engine; the constructor does not throw there, but the cell would stay blank.
+        if (Type.GetType("Mono.Runtime") != null) throw new PlatformNotSupportedException();
         var webBrowser = new DRARODORWebBrowser();
         webBrowser.DocumentText = "<html><body><h3>DRARODORWebBrowser</h3><p>Vorschau</p></body></html>";
         browser = webBrowser;

@@ -92,8 +92,7 @@ namespace DRARODOR.WebCommunication.Tests
 
       m_listener.Close();
       ApiRestCallResultData result = caller.DoApiRestCall(new ApiRestCallData { RelativeAddress = "x", HttpMethod = ApiRestCallHttpMethod.Get });
-      Assert.NotEqual(ApiRestCallCallResult.CallDone, result.CallResult);
-      Assert.True(result.CallResult >= ApiRestCallCallResult.Error);
+      Assert.Equal(ApiRestCallCallResult.ErrorHttpRequest, result.CallResult);
       File.Delete(logFile);
     }
   }

@@ -385,4 +385,33 @@ Public Class ExplorerJobTests
             m_fixture.WriteRights(AddInFixture.AllRights)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Für FSELVORA liest der Knopf eine Portal-Mail im WelriRen-Aufbau: der Besteller geht als
+    ''' genaue Adresse an den Messenger, dazu Positionen und Rechnungsadresse.
+    ''' </summary>
+    <Fact>
+    Public Sub SelvoraOrderButton_PortalMail_PassesOrdererPositionsAndInvoiceAddress()
+        Dim data = Path.Combine(m_fixture.DrarodorFolder, "StandInData", "Stammdaten.xml")
+        Dim original = File.ReadAllText(data)
+        Dim mail = SelectNewMail("Bestellung 4500012345", "bestellung@portal.welriren.test")
+        mail.Body = String.Join(vbCrLf, "Besteller", "Thomas Berger, t.berger@muster-maschinenbau.test", "Rechnungsprüfungsadresse",
+                                "Muster Maschinenbau GmbH", "GLN 4012345000009", "70173 Stuttgart", "Zu liefernde Artikel",
+                                "WR_FL-5500 Flansch", "4 Stk", "WR_SW-M8X40 Schraube", "12 Stk")
+        mail.Save()
+        Try
+            File.WriteAllText(data, original.Replace("BenutzerId=""KWEBER""", "BenutzerId=""FSELVORA"""))
+            m_fixture.WriteRights(AddInFixture.AllRights)
+            m_fixture.Session.Click("COIExplorerButtonNewOrderPositionsSelvoraWelriRen", m_fixture.Session.Explorer)
+            Dim line = WaitForLogLine("/order")
+            Assert.True(line.Contains(" /order /emailList:t.berger@muster-maschinenbau.test /no_domain_search "), line)
+            Assert.True(line.Contains("Kunde 10001 Muster Maschinenbau GmbH: neu: Auftrag, 2 Positionen, Rechnungsadresse"), line)
+            Dim items = XDocument.Load(line.Split({"/orderItems:"}, StringSplitOptions.None)(1).Split(" "c)(0).Trim(""""c).Replace("\", "/"))
+            Assert.Equal({"FL-5500", "SW-M8X40"}, items.Descendants("ArticleNumber").Select(Function(e) e.Value))
+            Assert.Equal({"4", "12"}, items.Descendants("Quantity").Select(Function(e) e.Value))
+        Finally
+            File.WriteAllText(data, original)
+            m_fixture.WriteRights(AddInFixture.AllRights)
+        End Try
+    End Sub
 End Class

@@ -260,10 +260,10 @@ Public Class COAEmailData
 
                 ' Bestimme die spezielle Extraction-Methode
                 extractor = New COAOrderDataExtractor
-                ' This user id selects the WelriRen extractors, which also set OrderEmailAddress
-                ' and the invoice address. For all other users those two keep their previous
-                ' values.
-                If DRARODORGlob.DrarodorApp.UserId.Equals("MMUSTER", StringComparison.CurrentCultureIgnoreCase) Then
+                ' The user of the WelriRen order button (COIExplorerButtonNewOrderPositionsSelvoraWelriRen)
+                ' gets the WelriRen extractors, which also set OrderEmailAddress and the invoice
+                ' address. For all other users those two keep their previous values.
+                If DRARODORGlob.DrarodorApp.UserId.Equals("FSELVORA", StringComparison.CurrentCultureIgnoreCase) Then
                     orderItems = extractor.ExtractOrderItemsWelriRen(orderDataText)
                     m_OrderEmailAddress = extractor.ExtractEmailAddressWelriRen(orderDataText)
                     Me.OrderData.InvoiceAddress = extractor.ExtractInvoiceAddressWelriRen(orderDataText)
