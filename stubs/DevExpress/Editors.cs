@@ -42,6 +42,7 @@ namespace DevExpress.XtraEditors
   {
     private BorderStyles m_borderStyle;
     private ImageLocation m_imageLocation;
+    private bool m_hideCaption;
 
     public string ToolTip { get => EditorToolTips.Get(this); set => EditorToolTips.Set(this, value); }
 
@@ -72,6 +73,21 @@ namespace DevExpress.XtraEditors
     public DefaultBoolean ShowFocusRectangle { get; set; } = DefaultBoolean.Default;
 
     protected override bool ShowFocusCues => ShowFocusRectangle != DefaultBoolean.False && base.ShowFocusCues;
+
+    // Mono's Button draws its caption into the client area less 4 px a side and drops it when the
+    // line does not fit whole (10 pt at 24 px and lower), so the base paints an overlaid caption's
+    // button with an empty Text and the caption is drawn here.
+    public override string Text { get => m_hideCaption ? "" : base.Text; set => base.Text = value; }
+
+    protected override void OnPaint(PaintEventArgs e)
+    {
+      m_hideCaption = TextImageRelation == TextImageRelation.Overlay;
+      base.OnPaint(e);
+      m_hideCaption = false;
+      if (TextImageRelation == TextImageRelation.Overlay)
+        TextRenderer.DrawText(e.Graphics, Text, Font, ClientRectangle, Enabled ? ForeColor : SystemColors.GrayText,
+          TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter | TextFormatFlags.SingleLine | TextFormatFlags.EndEllipsis);
+    }
   }
 
   /// <summary>Check box; drawn as radio button with SvgRadio1, grouped by RadioGroupIndex.</summary>
