@@ -83,29 +83,41 @@ namespace OfficeHost
         /// <summary>The ribbon id whose XML holds the control, and the context a click on it gets by default.</summary>
         protected abstract (string RibbonId, object Context) DefaultTarget(string controlId);
 
-        private (RibbonCallbacks, RibbonXControl, object) Resolve(string controlId, object context)
+        private (RibbonCallbacks, RibbonXControl, object, string) Resolve(string controlId, object context)
         {
             var (id, ctx) = DefaultTarget(controlId);
             var cb = RibbonFor(id) ?? throw new InvalidOperationException("The add-in has no Ribbon XML for " + id);
             var c = cb.Xml.Find(controlId) ?? throw new ArgumentException("No Ribbon XML control " + controlId);
-            return (cb, c, context ?? ctx);
+            return (cb, c, context ?? ctx, id);
+        }
+
+        // Office asks a tab's getVisible when the window's ribbon is shown and on Invalidate, not at every click.
+        private readonly Dictionary<(object, RibbonXControl), bool> _tabVisible = new Dictionary<(object, RibbonXControl), bool>();
+
+        protected HostSession() { RibbonUI.Invalidated += id => _tabVisible.Clear(); }
+
+        protected bool TabVisible(string ribbonId, RibbonXControl tab, object window)
+        {
+            if (!_tabVisible.TryGetValue((window, tab), out bool visible))
+                _tabVisible[(window, tab)] = visible = RibbonFor(ribbonId).IsVisible(tab, window);
+            return visible;
         }
 
         /// <summary>Runs onAction of a Ribbon XML control; context defaults to the window the control is shown in. As in
         /// Office, a control that is not visible or not enabled there, or whose group, menu or tab is not, is not run.</summary>
         public void Click(string controlId, object context = null)
         {
-            var (cb, c, ctx) = Resolve(controlId, context);
+            var (cb, c, ctx, id) = Resolve(controlId, context);
             for (var x = c; x != null; x = x.Parent)
-                if (!cb.IsVisible(x, ctx) || !cb.IsEnabled(x, ctx)) { Log.Info("not clicked, hidden or disabled: " + x); return; }
+                if (!(x.Kind == "tab" ? TabVisible(id, x, ctx) : cb.IsVisible(x, ctx)) || !cb.IsEnabled(x, ctx)) { Log.Info("not clicked, hidden or disabled: " + x); return; }
             cb.OnAction(c, ctx);
         }
         /// <summary>Asks getVisible (or the visible attribute).</summary>
-        public bool IsVisible(string controlId, object context = null) { var (cb, c, ctx) = Resolve(controlId, context); return cb.IsVisible(c, ctx); }
+        public bool IsVisible(string controlId, object context = null) { var (cb, c, ctx, _) = Resolve(controlId, context); return cb.IsVisible(c, ctx); }
         /// <summary>Asks getEnabled (or the enabled attribute).</summary>
-        public bool IsEnabled(string controlId, object context = null) { var (cb, c, ctx) = Resolve(controlId, context); return cb.IsEnabled(c, ctx); }
+        public bool IsEnabled(string controlId, object context = null) { var (cb, c, ctx, _) = Resolve(controlId, context); return cb.IsEnabled(c, ctx); }
         /// <summary>Asks getLabel (or the label attribute).</summary>
-        public string GetLabel(string controlId, object context = null) { var (cb, c, ctx) = Resolve(controlId, context); return cb.GetLabel(c, ctx); }
+        public string GetLabel(string controlId, object context = null) { var (cb, c, ctx, _) = Resolve(controlId, context); return cb.GetLabel(c, ctx); }
 
         /// <summary>A designer ribbon by its Name or type name.</summary>
         public RibbonBase DesignerRibbon(string ribbonNameOrType)
@@ -141,7 +153,7 @@ namespace OfficeHost
         public const string ReadRibbonId = "Microsoft.Outlook.Mail.Read";
         public const string ComposeRibbonId = "Microsoft.Outlook.Mail.Compose";
 
-        private OutlookSession() { RibbonUI.Invalidated += id => _tabVisible.Clear(); }
+        private OutlookSession() { }
 
         /// <summary>Starts an Outlook add-in headless: opens the store (made when missing) with one Explorer on the Inbox,
         /// then runs the add-in's VSTO start (ribbon, Startup). Once per process and assembly: a second call returns
@@ -187,16 +199,6 @@ namespace OfficeHost
             }
             var ce = RibbonFor(ExplorerRibbonId)?.Xml.Find(controlId);
             return (ExplorerRibbonId, ce != null && ce.InContextMenu ? (object)Explorer.Selection : Explorer);
-        }
-
-        // Office asks a tab's getVisible when the window's ribbon is shown and on Invalidate, not at every click.
-        private readonly Dictionary<(object, RibbonXControl), bool> _tabVisible = new Dictionary<(object, RibbonXControl), bool>();
-
-        private bool TabVisible(string ribbonId, RibbonXControl tab, object window)
-        {
-            if (!_tabVisible.TryGetValue((window, tab), out bool visible))
-                _tabVisible[(window, tab)] = visible = RibbonFor(ribbonId).IsVisible(tab, window);
-            return visible;
         }
 
         /// <summary>Makes a folder (path relative to the store, e.g. "Inbox/Projekte") the Explorer's current folder.</summary>
