@@ -81,10 +81,11 @@ namespace DevExpress.XtraEditors
 
     protected override void OnPaint(PaintEventArgs e)
     {
-      m_hideCaption = TextImageRelation == TextImageRelation.Overlay;
+      bool overlay = TextImageRelation == TextImageRelation.Overlay;
+      m_hideCaption = overlay;
       base.OnPaint(e);
       m_hideCaption = false;
-      if (TextImageRelation == TextImageRelation.Overlay)
+      if (overlay)
         TextRenderer.DrawText(e.Graphics, Text, Font, ClientRectangle, Enabled ? ForeColor : SystemColors.GrayText,
           TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter | TextFormatFlags.SingleLine | TextFormatFlags.EndEllipsis);
     }

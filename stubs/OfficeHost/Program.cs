@@ -72,9 +72,8 @@ namespace OfficeHost
             {
                 // Mono leaves the other windows disabled when a modal dialog ends with Hide(); Windows enables them
                 // again. A quit asked for while a dialog is open ends the host once the dialog is gone.
-                var forms = Application.OpenForms.Cast<Form>().ToList();
-                var modal = forms.LastOrDefault(f => f.Modal && f.Visible);
-                foreach (var f in forms.Where(f => !f.Enabled && (modal == null || f == modal))) f.Enabled = true;
+                var modal = ScriptRunner.Dialog();
+                foreach (var f in Application.OpenForms.Cast<Form>().ToList().Where(f => !f.Enabled && (modal == null || f == modal))) f.Enabled = true;
                 if (quit && modal == null && !main.IsDisposed) { quit = false; main.Close(); }
             };
             if (script != null) main.Shown += (o, e) => { _runner = new ScriptRunner(script, session, main); _runner.Start(); };

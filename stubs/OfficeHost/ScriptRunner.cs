@@ -39,7 +39,8 @@ namespace OfficeHost
 
         internal void Start() => _timer.Start();
 
-        private static Form Dialog() => Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible);
+        /// <summary>The open modal dialog on top, or null.</summary>
+        internal static Form Dialog() => Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible);
 
         private void Next()
         {
