@@ -9,6 +9,7 @@
 //   click <controlId>          Ribbon XML control (onAction), or a designer button as <Button> or <Ribbon>.<Button>;
 //                              nothing but a log line when the control (its group, menu or tab) is hidden or disabled
 //   press <text|name>          a button of the open modal dialog (the steps after one that opens a dialog run while it is open)
+//                              while a modal dialog is open only press and wait run; any other step waits until it is closed
 //   send | save | close        Outlook: active inspector; save also saves the Word document
 //   wait <milliseconds>        pause
 //   quit                       end the host
@@ -46,6 +47,9 @@ namespace OfficeHost
         {
             // The timer ticks on while a step runs; the next step starts then only inside a modal dialog's loop.
             if (_running > 0 && Dialog() == null) return;
+            // As for a user, only the dialog's own buttons (and waiting) are reachable while a modal dialog is open.
+            if (Dialog() != null && _steps.Count > 0 &&
+                !new[] { "press", "wait" }.Contains(_steps.Peek().Split(' ')[0].ToLowerInvariant())) return;
             _timer.Stop();
             _timer.Interval = 500;
             if (_steps.Count == 0 || _main.IsDisposed) return;
