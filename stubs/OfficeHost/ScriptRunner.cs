@@ -46,10 +46,10 @@ namespace OfficeHost
         private void Next()
         {
             // The timer ticks on while a step runs; the next step starts then only inside a modal dialog's loop.
-            if (_running > 0 && Dialog() == null) return;
+            var dialog = Dialog();
+            if (_running > 0 && dialog == null) return;
             // As for a user, only the dialog's own buttons (and waiting) are reachable while a modal dialog is open.
-            if (Dialog() != null && _steps.Count > 0 &&
-                !new[] { "press", "wait" }.Contains(_steps.Peek().Split(' ')[0].ToLowerInvariant())) return;
+            if (dialog != null && _steps.Count > 0 && !new[] { "press", "wait" }.Contains(Command(_steps.Peek()))) return;
             _timer.Stop();
             _timer.Interval = 500;
             if (_steps.Count == 0 || _main.IsDisposed) return;
@@ -81,10 +81,12 @@ namespace OfficeHost
             return ((OutlookWindow)_main).InspectorWindows.First(w => w.Inspector == insp);
         }
 
+        private static string Command(string line) => line.Split(' ')[0].ToLowerInvariant();
+
         private void Run(string line)
         {
             var sp = line.IndexOf(' ');
-            var cmd = (sp < 0 ? line : line.Substring(0, sp)).ToLowerInvariant();
+            var cmd = Command(line);
             var arg = sp < 0 ? "" : line.Substring(sp + 1).Trim();
             var outlook = _session as OutlookSession;
             switch (cmd)
