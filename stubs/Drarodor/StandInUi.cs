@@ -37,8 +37,7 @@ namespace DRARODOR.StandIn
         {
             if (entries.Count == 0) return null;
             if (entries.Count == 1 && !always) return entries[0];
-            List<ChoiceEntry<T>> chosen = Choose(env, title, entries, false);
-            return chosen?.FirstOrDefault();
+            return Choose(env, title, entries, false)?.FirstOrDefault();
         }
 
         /// <summary>Lets the user pick one or several entries; null when cancelled.</summary>

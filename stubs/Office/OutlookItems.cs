@@ -113,7 +113,7 @@ namespace Microsoft.Office.Interop.Outlook
 
     public class MailItem : _MailItem
     {
-        private static readonly DateTime NoDate = new DateTime(4501, 1, 1);
+        internal static readonly DateTime NoDate = new DateTime(4501, 1, 1);
         private readonly List<Recipient> _recipients = new List<Recipient>();
         private readonly List<Attachment> _attachments = new List<Attachment>();
         private readonly List<UserProperty> _properties = new List<UserProperty>();
@@ -553,7 +553,7 @@ namespace Microsoft.Office.Interop.Outlook
                 case OlUserPropertyType.olInteger: return string.IsNullOrEmpty(text) ? 0 : (int)Math.Round(double.Parse(text, CultureInfo.InvariantCulture));
                 case OlUserPropertyType.olNumber: return string.IsNullOrEmpty(text) ? 0.0 : double.Parse(text, CultureInfo.InvariantCulture);
                 case OlUserPropertyType.olYesNo: return text == "1" || string.Equals(text, "true", StringComparison.OrdinalIgnoreCase);
-                case OlUserPropertyType.olDateTime: return string.IsNullOrEmpty(text) ? new DateTime(4501, 1, 1) : DateTime.Parse(text, CultureInfo.InvariantCulture);
+                case OlUserPropertyType.olDateTime: return string.IsNullOrEmpty(text) ? MailItem.NoDate : DateTime.Parse(text, CultureInfo.InvariantCulture);
                 default: return text ?? "";
             }
         }

@@ -189,10 +189,7 @@ namespace OfficeHost
                 if (c.Kind == "menu" || c.Kind == "dynamicMenu")
                     FillMenu(item.DropDownItems, cb, c.Kind == "dynamicMenu" ? cb.GetContent(c, ctx)?.Children ?? new List<RibbonXControl>() : c.Children, ctx);
                 else
-                {
-                    var control = c;
-                    item.Click += (s, e) => Run(() => cb.OnAction(control, ctx));
-                }
+                    item.Click += (s, e) => Run(() => cb.OnAction(c, ctx));
                 items.Add(item);
             }
         }

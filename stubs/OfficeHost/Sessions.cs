@@ -54,10 +54,7 @@ namespace OfficeHost
                 Loaded = loaded;
                 if (loaded.RibbonExtensibility != null) RibbonFor(firstRibbonId);
                 foreach (var r in loaded.DesignerRibbons)
-                {
-                    var ribbon = r;
-                    AddInLoader.Invoke(() => { ribbon.PerformLoad(RibbonUI); return null; });
-                }
+                    AddInLoader.Invoke(() => { r.PerformLoad(RibbonUI); return null; });
             });
         }
 

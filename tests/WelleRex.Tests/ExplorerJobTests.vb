@@ -180,8 +180,7 @@ Public Class ExplorerJobTests
 
     <Fact>
     Public Sub NoMailSelected_ShowsMessage_CallsNothing()
-        Dim session = m_fixture.Session
-        session.Select(New Outlook.MailItem() {})
+        m_fixture.Session.Select(New Outlook.MailItem() {})
         Dim seen As String = Nothing
         ClickAndAnswer("COIExplorerButtonShowInfo", Sub(f) seen = ArchiveJobTests.MessageText(f))
         Assert.Equal(DRARODORGlob.GetResourceString("ui.message.noEmailSelected"), seen)
