@@ -10,7 +10,7 @@ Public Class HostTests
     Private ReadOnly m_root As String = Path.Combine(Path.GetTempPath(), "WelleRexHostTests_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly m_config As String = Path.Combine(m_root, "config", "DRARODOR GmbH", "WelleRex", "DRARODOR")
     ' App.dll liegt wie im README im Build-Ordner des Add-ins, nicht neben OfficeHost.exe.
-    Private ReadOnly m_appDll As String = Path.Combine(AddInFixture.RepoRoot(), "005_WelleRex", "src",
+    Private ReadOnly m_appDll As String = Path.Combine(AddInFixture.RepoRoot(), "WelleRex",
         AppDomain.CurrentDomain.BaseDirectory.Substring(Path.Combine(AddInFixture.RepoRoot(), "tests", "WelleRex.Tests").Length).Trim(Path.DirectorySeparatorChar), "App.dll")
 
     ''' <summary>
