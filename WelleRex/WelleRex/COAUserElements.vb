@@ -585,7 +585,7 @@ Namespace WelleRex
 
                                     DRARODORGlob.WriteLog("COAUserElements.MICEmailToProjectManagement_OnClick E-Mail in die Zwischenablage", 1106)
 
-                                    ' CDHM-3893 fkt 1504 00004/010: E-Mail über einen Button direkt in die Zwischenablage zu kopieren und damit die Projektakte zu öffnen
+                                    ' E-Mail über einen Button direkt in die Zwischenablage zu kopieren und damit die Projektakte zu öffnen
                                     ProjectManagamentDataHandler.EMailToProjectManagementByClipboard(mailitem)
 
                             End Select

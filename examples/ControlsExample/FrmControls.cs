@@ -28,7 +28,7 @@ namespace ControlsExample
     public FrmControls()
     {
       UserLookAndFeel.Default.SetSkinStyle(SkinStyle.Office2019White);
-      Text = "ControlsExample – 008 DRARODOR.UI.DevEx.WindowsFormsElements / 009 DRARODOR.UI.WindowsFormsElements";
+      Text = "ControlsExample – DRARODOR.UI.DevEx.WindowsFormsElements / DRARODOR.UI.WindowsFormsElements";
       Size = new Size(1600, 1000);
       StartPosition = FormStartPosition.CenterScreen;
 
@@ -44,19 +44,19 @@ namespace ControlsExample
       main.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100));
       Controls.Add(main);
 
-      var group008 = new DRARODORDevExGroupControl("008 DRARODOR.UI.DevEx.WindowsFormsElements (DevExpress stand-in)");
-      group008.AppearanceCaption.Font = new Font(Font.FontFamily, 11f, FontStyle.Bold);
-      main.Controls.Add(group008, 0, 0);
-      var grid008 = NewGrid(8, 5);
-      group008.Controls.Add(grid008);
-      Fill008(grid008);
+      var devExGroup = new DRARODORDevExGroupControl("DRARODOR.UI.DevEx.WindowsFormsElements (DevExpress stand-in)");
+      devExGroup.AppearanceCaption.Font = new Font(Font.FontFamily, 11f, FontStyle.Bold);
+      main.Controls.Add(devExGroup, 0, 0);
+      var devExGrid = NewGrid(8, 5);
+      devExGroup.Controls.Add(devExGrid);
+      FillDevEx(devExGrid);
 
-      var group009 = new DRARODORDevExGroupControl("009 DRARODOR.UI.WindowsFormsElements (WinForms)");
-      group009.AppearanceCaption.Font = new Font(Font.FontFamily, 11f, FontStyle.Bold);
-      main.Controls.Add(group009, 0, 1);
-      var grid009 = NewGrid(7, 3);
-      group009.Controls.Add(grid009);
-      Fill009(grid009);
+      var winFormsGroup = new DRARODORDevExGroupControl("DRARODOR.UI.WindowsFormsElements (WinForms)");
+      winFormsGroup.AppearanceCaption.Font = new Font(Font.FontFamily, 11f, FontStyle.Bold);
+      main.Controls.Add(winFormsGroup, 0, 1);
+      var winFormsGrid = NewGrid(7, 3);
+      winFormsGroup.Controls.Add(winFormsGrid);
+      FillWinForms(winFormsGrid);
     }
 
     private static TableLayoutPanel NewGrid(int columns, int rows)
@@ -95,7 +95,7 @@ namespace ControlsExample
       return image;
     }
 
-    private void Fill008(TableLayoutPanel grid)
+    private void FillDevEx(TableLayoutPanel grid)
     {
       var names = new List<object>(m_people);
 
@@ -220,7 +220,7 @@ namespace ControlsExample
       return listBox;
     }
 
-    private void Fill009(TableLayoutPanel grid)
+    private void FillWinForms(TableLayoutPanel grid)
     {
       var dataGrid = new DRARODORDataGridView(1);
       dataGrid.Columns.Add("name", "Name");

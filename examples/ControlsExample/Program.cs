@@ -4,8 +4,8 @@ using System.Windows.Forms;
 namespace ControlsExample
 {
   /// <summary>
-  /// Shows every public control of the two control libraries (008 on the DevExpress stand-in, 009 on
-  /// WinForms) on one form, filled with sample data.
+  /// Shows every public control of the two control libraries (DRARODOR.UI.DevEx.WindowsFormsElements on the
+  /// DevExpress stand-in, DRARODOR.UI.WindowsFormsElements on WinForms) on one form, filled with sample data.
   /// </summary>
   internal static class Program
   {

@@ -9,7 +9,7 @@ using DRARODOR.WebCommunication.Data;
 namespace LibrariesExample
 {
   /// <summary>
-  /// Beispiel für die Bibliotheken 001, 002, 003 und 007: ruft jede öffentliche Funktion mit den Werten der Kommandozeile auf.
+  /// Beispiel für die Bibliotheken DRARODOR.UI.Helper, DRARODOR.UI.Globals, DRARODOR.WebCommunication.Communicator und DRARODOR.WebCommunication.Data: ruft jede öffentliche Funktion mit den Werten der Kommandozeile auf.
   /// </summary>
   internal static class Program
   {

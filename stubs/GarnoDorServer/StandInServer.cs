@@ -1,4 +1,4 @@
-// Stand-in for the GarnoDor web API server that the client library DRARODOR.GarnoDor.WebApi (006) calls:
+// Stand-in for the GarnoDor web API server that the client library DRARODOR.GarnoDor.WebApi calls:
 // POST Token (password grant), GET api/config, GET api/config/userContext, GET api/search/Person (+ byPhone,
 // byMail) and GET/PUT/POST/DELETE on api/master/customer and api/master/supplier. It listens on 127.0.0.1
 // only and keeps customers, suppliers and contacts in memory, seeded from a JSON file (garnodor-seed.json);
