@@ -183,6 +183,7 @@ Public Class COAEmailData
 		Dim AddressHelperClass As New COAEmailAddressHelper
 
 		Try
+			m_SenderAddress = ""
 			AddressData = AddressHelperClass.GetSenderAddress(m_EmailItem)
 			m_SenderAddressFoundResult = AddressData.AddressSearchResult
 			If m_SenderAddressFoundResult > 0 Then
