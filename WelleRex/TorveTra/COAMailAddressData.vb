@@ -164,7 +164,7 @@ Public Class COAMailAddressData
             m_AddressSearchResult = -41
             m_Address = TryCast(er.PropertyAccessor.GetProperty(PR_SMTP_ADDRESS), String)
             DRARODORGlobalsHelper.DRARODOR.WriteLog("COAMailAddressData.ReadFromRecipient Adresse: " & m_Address, 32402)
-            m_AddressSearchResult = -41
+            m_AddressSearchResult = -42
             m_Name = er.Name
             DRARODORGlobalsHelper.DRARODOR.WriteLog("COAMailAddressData.ReadFromRecipient Name: " & m_Name, 32403)
             m_AddressSearchResult = -43
