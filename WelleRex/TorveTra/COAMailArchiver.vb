@@ -82,9 +82,9 @@ Public Class COAMailArchiver
                 DRARODORGlobalsHelper.DRARODOR.WriteLog("COAMailArchiver.DoArchive Nach m_Sender = eah.GetSenderAddress(m_MailItem)", 21026)
             End If
         Catch ex As System.Exception
-            ' The error is only logged and archiving goes on with whatever was assigned before the
-            ' failure.
+            ' The error is logged and archiving stops without calling the archive, returning 0.
             DRARODORGlobalsHelper.DRARODOR.WriteLog("COAMailArchiver.DoArchive Fehler beim Ermitteln der Absender Adresse: " & m_UserAddress, 21021)
+            Return AssignedId
         End Try
 
         DRARODORGlobalsHelper.DRARODOR.WriteLog("COAMailArchiver.DoArchive Benutzeradresse: " & m_UserAddress, 2102)
