@@ -56,7 +56,9 @@ Public Class COASendArchiveFolders
         If Not Me.m_DefaultFolder Is Nothing And Not Me.m_ArchiveFolder Is Nothing Then
             DRARODOR.WriteLog("COASendArchiveFolders.ArchiveEmails Ordner vorhanden ", 20002)
 
-            For Each ob In Me.m_ArchiveFolder.Items
+            Dim archiveItems As Outlook.Items = Me.m_ArchiveFolder.Items
+            For i As Integer = archiveItems.Count To 1 Step -1
+                ob = archiveItems.Item(i)
 
                 DRARODOR.WriteLog("COASendArchiveFolders.ArchiveEmails Item im Ordner", 20003)
 
@@ -70,13 +72,13 @@ Public Class COASendArchiveFolders
 
                         IsMarked = False
 
-                        For Each up In mi.UserProperties
-                            If up.Name = "DRARODORMustArchiveId" Then
+                        For Each uprop As Outlook.UserProperty In mi.UserProperties
+                            If uprop.Name = "DRARODORMustArchiveId" Then
                                 DRARODOR.WriteLog("COASendArchiveFolders.ArchiveEmails Property gefunden " + mi.Subject, 20005)
 
                                 IsMarked = True
                             End If
-                        Next up
+                        Next uprop
 
                         If IsMarked Then
 
@@ -133,7 +135,7 @@ Public Class COASendArchiveFolders
                         End If
                     End If
                 End If
-            Next ob
+            Next i
         End If
         DRARODOR.WriteLog("COASendArchiveFolders.ArchiveEmails Ende: " + Ret.ToString(), 20015)
 
