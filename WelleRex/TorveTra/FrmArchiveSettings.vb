@@ -114,6 +114,7 @@ Public Class FrmArchiveSettings
         ' The loader depends on this indentation, which puts a whitespace node between the two
         ' list elements.
         xmlWriter.Indentation = 4
+        Try
         xmlWriter.WriteStartDocument()
         xmlWriter.WriteStartElement("WelleRexEmailSettings")
         xmlWriter.WriteAttributeString("version", "1.0")
@@ -124,7 +125,9 @@ Public Class FrmArchiveSettings
 
         xmlWriter.WriteEndElement()
 
-        xmlWriter.Close()
+        Finally
+            xmlWriter.Close()
+        End Try
 
         Me.CmdLoadFromServer.Enabled = My.Computer.FileSystem.FileExists(m_ServerSettingsFilePath)
 
@@ -145,6 +148,7 @@ Public Class FrmArchiveSettings
 
         reader = New XmlTextReader(m_ServerSettingsFilePath)
 
+        Try
         Do While (reader.Read())
             Select Case reader.NodeType
                 Case XmlNodeType.Element
@@ -166,8 +170,9 @@ Public Class FrmArchiveSettings
                     End Select
             End Select
         Loop
-
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
 
     End Sub
 
