@@ -209,14 +209,16 @@ Public Class RibbonExplorer
                 If MyExplorer.Selection.Count > 0 Then
                     DRARODOR.WriteLog("RibbonExplorer.CmdArchive_Click E-Mail ausgewählt", 1083)
                     ' Outlook collections are 1-based. Only the first selected item is archived,
-                    ' and it must be a MailItem for this assignment to succeed.
-                    MailItem = MyExplorer.Selection(1)
-                    MailArch.MailItem = MailItem
+                    ' and only if it is a MailItem; other item types are skipped.
+                    MailItem = TryCast(MyExplorer.Selection(1), Microsoft.Office.Interop.Outlook.MailItem)
+                    If MailItem IsNot Nothing Then
+                        MailArch.MailItem = MailItem
 
-                    ' The "o" format gives a round-trip ISO 8601 timestamp that includes the UTC
-                    ' offset.
-                    MailArch.DoArchive(True, COAMailArchiver.COAArchiveOption.aoNormal, Now.ToString("o"), Nothing)
-                    DRARODOR.WriteLog("RibbonExplorer.CmdArchive_Click E-Mail archiviert", 1084)
+                        ' The "o" format gives a round-trip ISO 8601 timestamp that includes the UTC
+                        ' offset.
+                        MailArch.DoArchive(True, COAMailArchiver.COAArchiveOption.aoNormal, Now.ToString("o"), Nothing)
+                        DRARODOR.WriteLog("RibbonExplorer.CmdArchive_Click E-Mail archiviert", 1084)
+                    End If
                 End If
             End If
         End If
