@@ -143,6 +143,7 @@ Public NotInheritable Class ThisAddIn
     Private WithEvents m_Inspectors As Inspectors
     Private m_MailFoundRecheckCount As Long
     Private m_SendArchiveFolders As Collection
+    Private m_SyncControl As System.Windows.Forms.Control
     Private Sub ThisAddIn_BindingContextChanged(sender As Object, e As EventArgs) Handles Me.BindingContextChanged
         DRARODORGlobalsHelper.DRARODOR.WriteSystemLog("ThisAddIn BindingContextChanged", 11)
     End Sub
@@ -160,6 +161,8 @@ Public NotInheritable Class ThisAddIn
         ' Created before any send because OnItemSend and the timer iterate it without checking for
         ' Nothing.
         m_SendArchiveFolders = New Collection
+        m_SyncControl = New System.Windows.Forms.Control
+        m_SyncControl.CreateControl()
         DRARODORGlobalsHelper.DRARODOR.WriteSystemLog("ThisAddIn Startup", 14)
         ' Held in a WithEvents field so the Inspectors object stays referenced. In a local
         ' variable it could be collected and NewInspector would stop firing.
@@ -349,7 +352,9 @@ Public NotInheritable Class ThisAddIn
                                     ' handler from any earlier timer. Each archived send therefore
                                     ' restarts polling, with the first tick after 30 s and then
                                     ' one every 10 s.
+                                    If m_ArchiveTimer IsNot Nothing Then m_ArchiveTimer.Dispose()
                                     m_ArchiveTimer = New Timers.Timer
+                                    m_ArchiveTimer.SynchronizingObject = m_SyncControl
                                     m_ArchiveTimer.Interval = 30000 ' 30 Sekunden
                                     m_ArchiveTimer.Enabled = True
                                     m_ItemToArchiv = Nothing
@@ -382,6 +387,8 @@ Public NotInheritable Class ThisAddIn
             End If
         Catch ex As Exception
             DRARODORGlobalsHelper.DRARODOR.WriteLog("ThisAddIn.OnItemSend Fehler bei Archivierung: " & ex.Message, 510)
+        Finally
+            f.Dispose()
         End Try
     End Sub
 
