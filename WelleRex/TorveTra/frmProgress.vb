@@ -93,7 +93,7 @@ Public Class FrmProgress
     End Sub
 
     Public Sub ReInit(ByVal subAction As String, ByVal valueMax As Integer, ByVal countValue As Integer, ByVal countMask As String, ByVal speedMask As String, ByVal showType As ProgressBarShowTypes)
-        Me.m_lblSubHeader.Text = Me.m_subAction
+        Me.m_lblSubHeader.Text = subAction
         Me.m_lblCount.Text = ""
         Me.m_lblSpeed.Text = ""
 
