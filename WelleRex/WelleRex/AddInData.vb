@@ -279,12 +279,12 @@ Public Class AddInData
 
                     ' The key match ignores case and surrounding spaces. Double quotes are removed
                     ' from the value, e.g. Instance = "Test" gives Test.
-                    If UCase(Trim(configParts(0))) = UCase("Instance") Then
+                    If configParts.Length > 1 AndAlso UCase(Trim(configParts(0))) = UCase("Instance") Then
                         _InstanceName = Replace(Trim(configParts(1)), """", "")
                     End If
 
 
-                    If UCase(Trim(configParts(0))) = UCase("ShowName") Then
+                    If configParts.Length > 1 AndAlso UCase(Trim(configParts(0))) = UCase("ShowName") Then
                         _ShowName = Replace(Trim(configParts(1)), """", "")
                     End If
 
