@@ -406,8 +406,9 @@ Public Class COAEmailDataForArchiving
             If Me.m_mailDateTime < DateSerial(1990, 1, 1) Or Me.m_mailDateTime > DateAdd(DateInterval.Year, 1, Now) Then
                 Me.m_mailDateTime = Now
             End If
-            ' m_attachments is never cleared, so reading the same item a second time appends every
-            ' attachment again and the list no longer matches AttachmentSize.
+            ' m_attachments is cleared first, so reading the same item a second time does not
+            ' append every attachment again.
+            Me.m_attachments.Clear()
             Me.GetAttachmentsAndSize(mi)
             If SetFolderName Then
                 Try
@@ -470,12 +471,20 @@ Public Class COAEmailDataForArchiving
         '################################################
         If ea.Type <> Microsoft.Office.Interop.Outlook.OlAttachmentType.olByValue Then Return True
         '##########################################
-        sID = ea.PropertyAccessor.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x3712001E").ToString
-        sName = ea.PropertyAccessor.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x3713001E").ToString
+        sID = Convert.ToString(GetAttachmentProperty(ea, "http://schemas.microsoft.com/mapi/proptag/0x3712001E"))
+        sName = Convert.ToString(GetAttachmentProperty(ea, "http://schemas.microsoft.com/mapi/proptag/0x3713001E"))
         aRetVal = Not String.IsNullOrWhiteSpace(sID) Or Not String.IsNullOrWhiteSpace(sName)
-        If Not aRetVal Then aRetVal = CInt(ea.PropertyAccessor.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x37050003")) = 6
-        If Not aRetVal Then aRetVal = CInt(ea.PropertyAccessor.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x37140003")) = 4
+        If Not aRetVal Then aRetVal = CInt(GetAttachmentProperty(ea, "http://schemas.microsoft.com/mapi/proptag/0x37050003")) = 6
+        If Not aRetVal Then aRetVal = CInt(GetAttachmentProperty(ea, "http://schemas.microsoft.com/mapi/proptag/0x37140003")) = 4
         Return aRetVal
+    End Function
+    '###################################################################################################################
+    Private Shared Function GetAttachmentProperty(ea As Microsoft.Office.Interop.Outlook.Attachment, SchemaName As String) As Object
+        Try
+            Return ea.PropertyAccessor.GetProperty(SchemaName)
+        Catch ex As Runtime.InteropServices.COMException
+            Return Nothing
+        End Try
     End Function
     '######################################################################################################################
 End Class
