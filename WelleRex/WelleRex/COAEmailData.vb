@@ -147,9 +147,10 @@ Public Class COAEmailData
     Public Sub GetDataFromMailItem(mi As Microsoft.Office.Interop.Outlook.MailItem)
         m_OutlookInspector = Nothing
         m_CurrentItem = Nothing
-        ' The caller's object is used as it is. m_EmailItemFoundResult is not set here, so on a
-        ' new instance it stays 0 and passes the "email selected" checks.
+        ' The caller's object is used as it is. m_EmailItemFoundResult is set from whether a
+        ' mail item was passed in.
         m_EmailItem = mi
+        m_EmailItemFoundResult = If(m_EmailItem IsNot Nothing, 1, -3)
 
         ' Bestimmen, ob MailItem vorhanden ist
         If m_EmailItem IsNot Nothing Then
@@ -200,8 +201,8 @@ Public Class COAEmailData
 
 
     ''' <summary>
-    ''' Returns an empty string if the file cannot be loaded or read, so the caller goes on to parse
-    ''' empty text.
+    ''' Passes the exception on if the file cannot be loaded or read, so GetOrderData logs the error
+    ''' instead of parsing empty text.
     ''' </summary>
     Private Function ExtractTextFromPDF(filePath As String) As String
         Dim result As String = ""
@@ -211,6 +212,7 @@ Public Class COAEmailData
                 result = pdfProcessor.Text
             End Using
         Catch
+            Throw
         End Try
 
         Return result
