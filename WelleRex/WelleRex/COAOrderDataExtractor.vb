@@ -24,7 +24,7 @@ Public Class COAOrderDataExtractor
                 Try
                     Dim groups As GroupCollection = quantityMatches(0).Groups
                     If line.StartsWith(groups("quantity").Value) Then
-                        If currentQuantity >= 0 And currentQuantity <= 9 Then
+                        If Val(groups("quantity").Value) >= 0 And Val(groups("quantity").Value) <= 9 Then
                             currentQuantity = Val(groups("quantity").Value)
                         End If 'data inconsistency handling
                     End If
