@@ -383,7 +383,7 @@ Partial Public Class COAUserElements
 
     Private Sub DoNewEmail()
         ' Neue Email erstellen, Signatur etc. sind automatisch
-        CType(Globals.ThisAddIn.Application.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderSentMail).Items.Add(Outlook.OlItemType.olMailItem), Outlook._MailItem).Display()
+        CType(Globals.ThisAddIn.Application.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderDrafts).Items.Add(Outlook.OlItemType.olMailItem), Outlook._MailItem).Display()
     End Sub
 
     Private Sub DoShowInfo(EmailAddresses As String)
