@@ -416,6 +416,7 @@ Namespace WelleRex
                         DRARODORGlob.ArchivHandlingData.MultiEmailType = MultiEmailTypes.metSupplierInquiry
 
                         ' loop the supplierlist and send emails
+                        Dim blnSendFailed As Boolean = False
                         Try
                             ' Any exception ends the loop. Recipients after the failing one get no
                             ' mail, but the reset below still runs.
@@ -442,6 +443,8 @@ Namespace WelleRex
 
                             Next
                         Catch ex As System.Exception
+                            blnSendFailed = True
+                            MsgBox(ex.Message, vbCritical)
                         End Try
                         ' reset the control data
                         DRARODORGlob.ArchivHandlingData.MultiEmailType = MultiEmailTypes.metUnknown
@@ -452,11 +455,13 @@ Namespace WelleRex
                         DRARODORGlob.ArchivHandlingData.UseDataOfFirstEmail = False
                         DRARODORGlob.ArchivHandlingData.UseUserTaskOfFirstEmail = False
 
-                        ' close the orig supplier contact mail but don't save
-                        Globals.ThisAddIn.Application.ActiveInspector().Close(OlInspectorClose.olDiscard)
+                        If Not blnSendFailed Then
+                            ' close the orig supplier contact mail but don't save
+                            Globals.ThisAddIn.Application.ActiveInspector().Close(OlInspectorClose.olDiscard)
 
-                        'confirm message
-                        MsgBox(DRARODORGlob.GetResourceString("ui.frmRecipients.emailsAreSent"))
+                            'confirm message
+                            MsgBox(DRARODORGlob.GetResourceString("ui.frmRecipients.emailsAreSent"))
+                        End If
                     End If
                 End If
             End If
