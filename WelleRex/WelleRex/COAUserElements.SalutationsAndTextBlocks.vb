@@ -54,6 +54,7 @@ Partial Public Class COAUserElements
                     MsgBox(DRARODORGlob.GetResourceString("ui.massage.insert.salutations.message.noMailAddressRecognized") & vbNewLine &
                            DRARODORGlob.GetResourceString("ui.massage.insert.salutations.message.noSalutationPossible") & vbNewLine &
                            DRARODORGlob.GetResourceString("ui.massage.insert.salutations.message.setAddressOrWait"))
+                    If System.Runtime.InteropServices.Marshal.IsComObject(obj) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
                     Exit Sub
                 End If
 
@@ -79,6 +80,7 @@ Partial Public Class COAUserElements
                     End If
                 Else
                     MsgBox(DRARODORGlob.GetResourceString("ui.massage.insert.salutations.message.noDataFound"))
+                    If System.Runtime.InteropServices.Marshal.IsComObject(obj) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(obj)
                     Exit Sub
                 End If
             End If
@@ -180,7 +182,7 @@ Partial Public Class COAUserElements
     ''' <param name="BoilerPlateSrcFilePath">Pfad der Rückgabe-XML-Datei</param>
     ''' <returns>Dateipfad des Textbausteins</returns>
     Private Function ReadBoilerPlateFilePathFromXml(ByVal BoilerPlateSrcFilePath As String) As String
-        Dim curReader As XmlReader
+        Dim curReader As XmlReader = Nothing
         Dim boilerPlateFilePath As String = ""
         Try
             ' With no resolver, external resources referenced by the file are not fetched.
@@ -206,6 +208,7 @@ Partial Public Class COAUserElements
             curReader.Close()
         Catch ex As Exception
             DRARODORGlob.WriteLog("RibbonEdit.ReadBoilerPlateFilePathFromXml Fehler: " & ex.Message, 360)
+            If curReader IsNot Nothing Then curReader.Close()
         End Try
 
         ' An empty path is returned when nothing was found or reading failed. The caller's
@@ -290,7 +293,7 @@ Partial Public Class COAUserElements
     ''' <param name="BoilerPlatesSrcFilePath">Pfad des Importxml</param>
     ''' <returns>Liste der ausgelesenen Textbausteindaten</returns>
     Private Function ReadTextBlocksFromXml(ByVal BoilerPlatesSrcFilePath As String) As List(Of TextBlockData)
-        Dim curReader As XmlReader
+        Dim curReader As XmlReader = Nothing
         Dim fieldKey As String = ""
         Dim TextBlockDataList As New List(Of TextBlockData)
         Try
@@ -370,6 +373,7 @@ Partial Public Class COAUserElements
             End If
         Catch ex As Exception
             DRARODORGlob.WriteLog("RibbonEdit.ReadTextBlocksFromXml Fehler: " & ex.Message, 339)
+            If curReader IsNot Nothing Then curReader.Close()
         End Try
 
         ' After a read error the blocks collected so far are returned; a missing file yields an
@@ -439,7 +443,7 @@ Partial Public Class COAUserElements
     ''' <param name="SalutationFilePath">Rückgabexml</param>
     ''' <returns>Liste der Anreden</returns>
     Private Function ReadSalutationsFromXml(ByVal SalutationFilePath As String) As List(Of String)
-        Dim curReader As XmlReader
+        Dim curReader As XmlReader = Nothing
         Dim salutations As New List(Of String)
         Dim fieldKey As String = ""
         Try
@@ -466,6 +470,7 @@ Partial Public Class COAUserElements
             curReader.Close()
         Catch ex As Exception
             DRARODORGlob.WriteLog("RibbonEdit.ReadSalutationFromXml Fehler: " & ex.Message, 370)
+            If curReader IsNot Nothing Then curReader.Close()
         End Try
 
         ' After a read error the salutations read so far are returned.
