@@ -158,6 +158,7 @@ Partial Public Class COAUserElements
                     ' Blocks the Outlook UI thread until the external tool exits, so that the file
                     ' is complete before the mail is closed.
                     oProzess.WaitForExit()
+                    oProzess.Dispose()
 
                     ' Discards the mail without saving; its content survives only in the .msg file
                     ' written above.
@@ -493,7 +494,7 @@ Partial Public Class COAUserElements
             Dim oExportPfad = DRARODORGlob.EmailReminderSettings.EmailReminderSettingsHandling.GetReminderPath(True)
             DRARODORGlob.WriteLog("COAUserElements.StartEmailReminder Export Pfad: " & oExportPfad, 1071)
 
-            Dim frm As New FrmEmailReminderSettings(DRARODORGlob.EmailReminderSettings.EmailReminderSettingsHandling,
+            Using frm As New FrmEmailReminderSettings(DRARODORGlob.EmailReminderSettings.EmailReminderSettingsHandling,
                                                     DRARODORGlob.EmailReminderSettings.EmailReminderLogger,
                                                     DRARODORGlob.EmailReminderSettings.EmailReminderLanguageHandler,
                                                     oExportPfad, mi,
@@ -517,6 +518,7 @@ Partial Public Class COAUserElements
                 DRARODORGlob.EmailReminderSettings.EmailReminderSettingsHandling.CreateNewEmailReminder(mi, frm.ResultValue)
                 DRARODORGlob.WriteLog("COAUserElements.StartEmailReminder Daten exportiert", 1077)
             End If
+            End Using
 
         Catch ex As System.Exception
             Dim oEx As System.Exception = ex
