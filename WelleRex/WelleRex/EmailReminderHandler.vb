@@ -360,10 +360,13 @@ Public Class EmailReminderHandler
                                                           showSender,
                                                           senderAddressSet)
 
-            ' MultiSendOn is True while Send runs and is set back to False once it returns.
+            ' MultiSendOn is True while Send runs and is set back to False once it returns or throws.
             DRARODORGlob.ArchivHandlingData.MultiSendOn = True
-            myMailItem.Send()
-            DRARODORGlob.ArchivHandlingData.MultiSendOn = False
+            Try
+                myMailItem.Send()
+            Finally
+                DRARODORGlob.ArchivHandlingData.MultiSendOn = False
+            End Try
 
             Return True
         Catch ex As System.Exception
