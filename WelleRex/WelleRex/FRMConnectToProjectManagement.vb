@@ -777,6 +777,11 @@ Public Class FrmConnectToProjectManagement
     ''' </summary>
     Private Sub m_bgw_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles m_bgw.RunWorkerCompleted
 
+        If e.Error IsNot Nothing Then
+            m_dataHandlingResult = False
+            m_dataHandlingErrortext = e.Error.Message
+        End If
+
         Select Case m_activeWorkerJob
             Case WorkerJobs.wjReadUsers
                 EndReadUsers()
@@ -906,7 +911,7 @@ Public Class FrmConnectToProjectManagement
                 ' ready before the list is filled. Rows are matched by GroupId against the group
                 ' Name, ignoring case, which is the same rule ShowRows uses. For example, rows
                 ' with GroupId "abc", "ABC" and "xyz" give the group named "Abc" a RowCount of 2.
-                rg.RowCount = m_rows.Where(Function(x) x.GroupId.Equals(rg.Name, StringComparison.InvariantCultureIgnoreCase)).Count
+                rg.RowCount = m_rows.Where(Function(x) x IsNot Nothing AndAlso x.GroupId IsNot Nothing AndAlso x.GroupId.Equals(rg.Name, StringComparison.InvariantCultureIgnoreCase)).Count
             Next
 
         End If
@@ -1013,7 +1018,7 @@ Public Class FrmConnectToProjectManagement
 
     ''' <summary>
     ''' On success the result message is shown and the timer closes the form after its interval
-    ''' (2000 ms). On failure only the error text is shown.
+    ''' (2000 ms). On failure the error text is shown and the task lists come back for another try.
     ''' </summary>
     Private Sub EndConnectEmailToRow()
 
@@ -1024,6 +1029,7 @@ Public Class FrmConnectToProjectManagement
             m_timerShowResult.Enabled = True
         Else
             MsgBox(m_dataHandlingErrortext, vbCritical, DRARODORGlob.GetResourceString("ui.frmConnectToProjectManagement.msgBoxHeader"))
+            ShowProjectManagement()
 
         End If
 
@@ -1218,7 +1224,7 @@ Public Class FrmConnectToProjectManagement
         m_tlpButtons.ColumnStyles(0).Width = 0 * sf
         m_tlpButtons.ColumnStyles(1).Width = 200 * sf
         m_tlpButtons.ColumnStyles(3).Width = 280 * sf
-        m_tlpButtons.ColumnStyles(2).Width = 8 * sf
+        m_tlpButtons.ColumnStyles(4).Width = 8 * sf
         m_tlpButtons.ColumnStyles(5).Width = 280 * sf
         m_tlpButtons.ColumnStyles(6).Width = 0 * sf
 
