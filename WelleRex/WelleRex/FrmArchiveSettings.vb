@@ -93,6 +93,7 @@ Public Class FrmArchiveSettings
         xmlWrt.Formatting = System.Xml.Formatting.Indented
         xmlWrt.Indentation = 4
 
+        Try
         xmlWrt.WriteStartDocument()
 
         'erstmal allgemeine infos schreiben
@@ -107,7 +108,9 @@ Public Class FrmArchiveSettings
         'Ende Element <WelleRexEmailSettings>
         xmlWrt.WriteEndElement()
 
-        xmlWrt.Close()
+        Finally
+            xmlWrt.Close()
+        End Try
 
         CmdLoadFromServer.Enabled = My.Computer.FileSystem.FileExists(m_ServerSettingsFilePath)
     End Sub
@@ -121,6 +124,7 @@ Public Class FrmArchiveSettings
             ' in the shared server file.
             settingsReader = New System.Xml.XmlTextReader(m_ServerSettingsFilePath) With {.XmlResolver = Nothing}
 
+            Try
             Dim tempValue As String
 
             While settingsReader.Read
@@ -144,7 +148,9 @@ Public Class FrmArchiveSettings
                 End Select
             End While
 
-            settingsReader.Close()
+            Finally
+                settingsReader.Close()
+            End Try
         End If
 
     End Sub
