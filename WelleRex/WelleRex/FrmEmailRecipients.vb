@@ -121,7 +121,7 @@ Public Class FrmEmailRecipients
             LblSalutation.Visible = False
 
             DgRecipients.Width = LblHeader.Width
-            DgRecipients.Height = CmdCancel.Top - 8 - DgRecipients.Top
+            DgRecipients.Height = CmdOk.Top - 8 - DgRecipients.Top
         Else
             ChkAddSalutation.Visible = True
             ChkAddSalutation.Width = LblHeader.Width
