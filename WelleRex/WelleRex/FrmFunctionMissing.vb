@@ -182,6 +182,12 @@ Public Class FrmFunctionMissing
         Close()
     End Sub
 
+    Private Sub FrmFunctionMissing_Disposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
+        m_fontHeader.Dispose()
+        m_fontInfo.Dispose()
+        m_fontInfoBold.Dispose()
+    End Sub
+
     Private Sub FrmFunctionMissing_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Sets the unscaled size again before the DPI check. DoScaling replaces it whenever the
         ' factor is not 1.
@@ -202,9 +208,9 @@ Public Class FrmFunctionMissing
     ''' Indexes must stay in step with the order of the style lists built in the constructor.
     ''' </summary>
     Private Sub DoScaling(sf As Double)
-        ' CType rounds to the nearest integer, so at 1.25 the form becomes 1000x700 and the text
+        ' CType rounds to the nearest integer, so at 1.25 the form becomes 850x550 and the text
         ' column 700.
-        Size = New System.Drawing.Size(CType(800 * sf, Integer), CType(560 * sf, Integer))
+        Size = New System.Drawing.Size(CType(680 * sf, Integer), CType(440 * sf, Integer))
         MinimumSize = Size
 
         m_tlpMain.ColumnStyles(0).Width = CType(8 * sf, Single)
