@@ -71,6 +71,11 @@ Public Class FrmProgress
 
     End Sub
 
+    Private Sub FrmProgress_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        m_tmStep.Enabled = False
+        m_tmStep.Dispose()
+    End Sub
+
     Private Sub m_tmStep_Tick(sender As Object, e As EventArgs) Handles m_tmStep.Tick
         m_lblSubHeader.Text = m_subAction
 
