@@ -458,6 +458,7 @@ Public Class FrmProjectManagementNewRow
     End Sub
 
     Private Sub m_buttonAdd_Click(sender As Object, e As EventArgs) Handles m_buttonAdd.Click
+        If m_bgw.IsBusy OrElse m_timerShowResult.Enabled Then Return
         CreateNewRow()
     End Sub
 
@@ -480,6 +481,11 @@ Public Class FrmProjectManagementNewRow
     End Sub
 
     Private Sub m_bgw_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles m_bgw.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            DRARODORGlobalsHelper.DRARODORGlob.WriteLog("FrmProjectManagementNewRow.m_bgw_RunWorkerCompleted, Fehler: " & e.Error.Message, DRARODORCommonCoreConstants.LogType.Outlook)
+            m_dataHandlingResult = False
+            m_dataHandlingErrortext = e.Error.Message
+        End If
         Select Case m_activeWorkerJob
             Case WorkerJobs.wjReadUsersData
                 EndReadUsersData()
@@ -585,6 +591,8 @@ Public Class FrmProjectManagementNewRow
             ' object.
             m_pmRowCreated = Nothing
             MsgBox(m_dataHandlingErrortext, MsgBoxStyle.Critical, DRARODORGlobalsHelper.DRARODORGlob.GetResourceString("ui.frmProjectManagementNewRow.msgBox.header"))
+            ShowRowAdd()
+            m_editRowAddRow.Select()
         End If
     End Sub
 #End Region
