@@ -336,11 +336,11 @@ Public Class FrmSettings
     ' function is available. Because OK writes the checkbox back, pressing OK in that state stores
     ' False.
     m_checkBoxArchiveOn.Checked = False
+    m_checkBoxArchiveByApi.Checked = DRARODORGlob.AddInData.ArchiveByApi
     ' VB's And does not short-circuit, so CheckFunctionAvailible runs even when
     ' InstallationComplete is False.
     If DRARODORGlob.DrarodorApp.InstallationComplete And DRARODORGlob.CheckFunctionAvailible(COAAction.COA_FT_Archive, True) Then
       m_checkBoxArchiveOn.Checked = DRARODORGlob.AddInData.ArchivFromOutlook
-      m_checkBoxArchiveByApi.Checked = DRARODORGlob.AddInData.ArchiveByApi
     End If
 
     ' The group is hidden whenever the function is unavailable, independent of the installation
@@ -410,8 +410,9 @@ Public Class FrmSettings
 
   Private Sub m_buttonArchiveSettings_Click(sender As Object, e As EventArgs) Handles m_buttonArchiveSettings.Click
     ' Opens a new modal instance on every click. Its result is not used here.
-    Dim frmArchiveSettings = New FrmArchiveSettings
-    frmArchiveSettings.ShowDialog()
+    Using frmArchiveSettings = New FrmArchiveSettings
+      frmArchiveSettings.ShowDialog()
+    End Using
   End Sub
 
   ''' <summary>
