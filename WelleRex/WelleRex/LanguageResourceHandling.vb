@@ -81,9 +81,12 @@ Public Class LanguageResourceHandling
             ' are fetched again on each start.
             Dim _Serializer As New System.Xml.Serialization.XmlSerializer(GetType(LanguageResourceData), New System.Xml.Serialization.XmlRootAttribute("LanguageResourceData"))
             Dim _FileStream As New System.IO.FileStream(_FilePath, IO.FileMode.Open)
-            Dim _LanguageResourceData As LanguageResourceData = DirectCast(_Serializer.Deserialize(_FileStream), LanguageResourceData)
-
-            _FileStream.Close()
+            Dim _LanguageResourceData As LanguageResourceData
+            Try
+                _LanguageResourceData = DirectCast(_Serializer.Deserialize(_FileStream), LanguageResourceData)
+            Finally
+                _FileStream.Close()
+            End Try
 
             If Not _LanguageResourceData Is Nothing Then
                 ' The cache counts only when both the stored language and the stored AddInDate
@@ -142,9 +145,12 @@ Public Class LanguageResourceHandling
             ' Deserialize throws. This name differs from the root of the cache file.
             Dim _Serializer As New System.Xml.Serialization.XmlSerializer(GetType(LanguageResultData), New System.Xml.Serialization.XmlRootAttribute("LanguageAskResults"))
             Dim _FileStream As New System.IO.FileStream(_FilePath, IO.FileMode.Open)
-            Dim _LanguageResultData As LanguageResultData = DirectCast(_Serializer.Deserialize(_FileStream), LanguageResultData)
-
-            _FileStream.Close()
+            Dim _LanguageResultData As LanguageResultData
+            Try
+                _LanguageResultData = DirectCast(_Serializer.Deserialize(_FileStream), LanguageResultData)
+            Finally
+                _FileStream.Close()
+            End Try
 
             If Not _LanguageResultData Is Nothing Then
                 If Not _LanguageResultData.Resources Is Nothing Then
