@@ -111,11 +111,13 @@ Public Class MailJobData
     mailItem.BCC = Bcc
     mailItem.Subject = Subject
 
-    ' The flag is raised only around Send. There is no Finally, so an exception from Send leaves
-    ' it True.
+    ' The flag is raised only around Send, and it is lowered again even when Send throws.
     DRARODORGlobalsHelper.DRARODORGlob.ArchivHandlingData.MultiSendOn = True
-    mailItem.Send()
-    DRARODORGlobalsHelper.DRARODORGlob.ArchivHandlingData.MultiSendOn = False
+    Try
+      mailItem.Send()
+    Finally
+      DRARODORGlobalsHelper.DRARODORGlob.ArchivHandlingData.MultiSendOn = False
+    End Try
 
   End Sub
 
