@@ -489,18 +489,26 @@ Public Class ProjectManagamentDataHandler
             Dim emailFileStream As FileStream = File.OpenRead(saveFilePath)
             DRARODORGlob.WriteLog("COAUserElements.EMailToProjectManagementByClipboard E-Mail file stream geöffnet", 1125)
 
-            Dim headerInfo As New Dictionary(Of String, String)
-            headerInfo.Add("fileName", mi.Subject & ".msg")
-            headerInfo.Add("contentType", "application/vnd.ms-outlook")
+            Dim textFile As DRARODOR.Utils.TextEncodedFile = Nothing
+            Try
+                Dim headerInfo As New Dictionary(Of String, String)
+                headerInfo.Add("fileName", mi.Subject & ".msg")
+                headerInfo.Add("contentType", "application/vnd.ms-outlook")
 
-            Dim textFile As New DRARODOR.Utils.TextEncodedFile(emailFileStream, headerInfo)
-            Dim textFileData As String = textFile.Encode()
-            DRARODORGlob.WriteLog("COAUserElements.EMailToProjectManagementByClipboard E-Mail encoded", 1125)
+                textFile = New DRARODOR.Utils.TextEncodedFile(emailFileStream, headerInfo)
+                Dim textFileData As String = textFile.Encode()
+                DRARODORGlob.WriteLog("COAUserElements.EMailToProjectManagementByClipboard E-Mail encoded", 1125)
 
-            ' The clipboard gets the encoded text only. The header carries the subject-based file
-            ' name and the Outlook message content type.
-            My.Computer.Clipboard.SetText(textFileData)
-            DRARODORGlob.WriteLog("COAUserElements.EMailToProjectManagementByClipboard E-Mail in Zwischenablage", 1125)
+                ' The clipboard gets the encoded text only. The header carries the subject-based file
+                ' name and the Outlook message content type.
+                My.Computer.Clipboard.SetText(textFileData)
+                DRARODORGlob.WriteLog("COAUserElements.EMailToProjectManagementByClipboard E-Mail in Zwischenablage", 1125)
+            Catch
+                If textFile IsNot Nothing Then textFile.Dispose()
+                emailFileStream.Close()
+                IO.File.Delete(saveFilePath)
+                Throw
+            End Try
 
             ' The encoder is disposed and the stream closed before the delete, because Windows
             ' refuses to delete a file that still has an open handle.
@@ -518,8 +526,9 @@ Public Class ProjectManagamentDataHandler
                 DRARODORGlob.WriteLog("COAUserElements.EMailToProjectManagementByClipboard, Fehler: " & ime.Message, 1139)
                 ime = ime.InnerException
             Loop
-            ' Failures are only logged. The user sees no message, and a saved .msg file may be
+            ' Failures are logged and the error text is shown to the user. A saved .msg file may be
             ' left in the temp folder.
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "WelleRex")
             Return
         End Try
 
