@@ -125,13 +125,17 @@ Public Class ProjectManagementRow
     End Function
     ''' <summary>
     ''' Parses array text by stripping brackets and quotes, e.g. ["a","b"] becomes {"a","b"}.
-    ''' Returns Nothing when the key is absent; a stored empty string yields one empty element.
+    ''' Returns Nothing when the key is absent; a stored empty string yields an empty array.
     ''' </summary>
     Private Function GetValueStringArray(key As String) As String()
         Dim retVal As String()
         If Not values Is Nothing Then
             Dim value As String = ""
             If values.TryGetValue(key, value) Then
+                If String.IsNullOrEmpty(value) Then
+                    retVal = New String() {}
+                    Return retVal
+                End If
                 value = value.Replace("[""", "")
                 value = value.Replace("""]", "")
                 value = value.Replace(""",""", ",")
