@@ -27,6 +27,11 @@ Public NotInheritable Class ThisAddIn
     ''' </summary>
     Private m_ArchiveTimerActive As Boolean = False
     ''' <summary>
+    ''' Set by OnItemSend when a mail is registered while m_ArchiveTimer_Elapsed runs, so the
+    ''' handler restarts the timer.
+    ''' </summary>
+    Private m_ArchiveRestartNeeded As Boolean = False
+    ''' <summary>
     ''' Set when an opened mail carries salutations. The first Activate of m_askSalutationInspector
     ''' consumes it.
     ''' </summary>
@@ -393,14 +398,18 @@ Public NotInheritable Class ThisAddIn
                                     currentproperty.Value = guid
                                     ' Records when the mail was registered. The dictionary is
                                     ' passed to ArchiveEmails on every timer run.
-                                    m_archiveTimes.Add(guid, DateAndTime.Now)
-                                    ' While the timer handler runs, it decides itself whether to
-                                    ' restart. Enabling here only when the timer is neither
-                                    ' enabled nor running avoids starting a second run on top of
-                                    ' it.
-                                    If Not m_ArchiveTimer.Enabled And Not m_ArchiveTimerActive Then
-                                        m_ArchiveTimer.Enabled = True
-                                    End If
+                                    SyncLock m_archiveTimes
+                                        m_archiveTimes.Add(guid, DateAndTime.Now)
+                                        ' While the timer handler runs, it decides itself whether to
+                                        ' restart. Enabling here only when the timer is neither
+                                        ' enabled nor running avoids starting a second run on top of
+                                        ' it.
+                                        If Not m_ArchiveTimer.Enabled And Not m_ArchiveTimerActive Then
+                                            m_ArchiveTimer.Enabled = True
+                                        ElseIf m_ArchiveTimerActive Then
+                                            m_ArchiveRestartNeeded = True
+                                        End If
+                                    End SyncLock
                                     DRARODORGlob.WriteLog($"ThisAddIn.OnItemSend Merker in E-Mail zum Archivieren gesetzt ID: {guid}", 506)
                                 Else
                                     MsgBox(String.Format(DRARODORGlob.GetResourceString("ui.message.emailSend.archivNotPossible"), DRARODORGlob.AddInData.FolderNameSendArchiv))
@@ -551,7 +560,9 @@ Public NotInheritable Class ThisAddIn
                     DRARODORGlob.WriteLog($"ThisAddIn.m_ArchiveTimer_Elapsed {m_SendArchiveFolders.Count} Verzeichnisse in Liste", 506)
                     For Each sendArchivFolders In m_SendArchiveFolders
                         Dim nRemain1 As Long = 0
-                        sendArchivFolders.ArchiveEmails(m_LastExplorer.Application, m_archiveTimes, nRemain1)
+                        SyncLock m_archiveTimes
+                            sendArchivFolders.ArchiveEmails(m_Application, m_archiveTimes, nRemain1)
+                        End SyncLock
                         nRemain += nRemain1
                     Next sendArchivFolders
                 Else
@@ -567,14 +578,17 @@ Public NotInheritable Class ThisAddIn
         ' nRemain is the sum over all folders, and any waiting mail keeps the 5 s retry going. If
         ' a folder throws, the counts of the folders after it are lost. The timer then restarts
         ' only when earlier folders reported waiting mails.
-        If nRemain > 0 Then
-            m_ArchiveTimer.Interval = 5000
-            m_ArchiveTimer.Enabled = True
-            DRARODORGlob.WriteLog("ThisAddIn.m_ArchiveTimer_Elapsed wieder gestartet", 506)
-        Else
-            DRARODORGlob.WriteLog("ThisAddIn.m_ArchiveTimer_Elapsed nicht wieder gestartet", 506)
-        End If
-        m_ArchiveTimerActive = False
+        SyncLock m_archiveTimes
+            If nRemain > 0 Or m_ArchiveRestartNeeded Then
+                m_ArchiveTimer.Interval = 5000
+                m_ArchiveTimer.Enabled = True
+                DRARODORGlob.WriteLog("ThisAddIn.m_ArchiveTimer_Elapsed wieder gestartet", 506)
+            Else
+                DRARODORGlob.WriteLog("ThisAddIn.m_ArchiveTimer_Elapsed nicht wieder gestartet", 506)
+            End If
+            m_ArchiveRestartNeeded = False
+            m_ArchiveTimerActive = False
+        End SyncLock
     End Sub
 
     Private Sub m_askSalutationTimer_Elapsed(ByVal sender As Object, ByVal e As Timers.ElapsedEventArgs) Handles m_askSalutationTimer.Elapsed
@@ -734,12 +748,13 @@ Public NotInheritable Class ThisAddIn
 
     Private Sub m_activateInspectorTabTimer_Elapsed(ByVal sender As Object, ByVal e As Timers.ElapsedEventArgs) Handles m_activateInspectorTabTimer.Elapsed
         Dim mailitem As Outlook.MailItem
-        Dim tmpObject As Object
+        Dim tmpObject As Object = Nothing
 
-        ' Read on every tick, also before initialization, and released at the end of each tick.
-        tmpObject = m_LastInspector.CurrentItem
+        ' Read only once initialization has finished, after the timer is disabled, and released
+        ' at the end of the tick.
         If DRARODORGlob.IsInitalized And Not DRARODORGlob.InitalizeRunning Then
             m_activateInspectorTabTimer.Enabled = False
+            tmpObject = m_LastInspector.CurrentItem
             If TypeOf tmpObject Is Outlook.MailItem Then
                 mailitem = tmpObject
                 ' Unsent mails get the write tab and sent or received mails the explorer tab, each
