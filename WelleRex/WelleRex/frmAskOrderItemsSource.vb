@@ -105,7 +105,9 @@ Public Class FrmAskOrderItemsSource
             row = dgData.Rows.Add
             dgData("type", row).Value = TYPE_ATTACHMENT
             ' ExtractAssociatedIcon throws if no file exists at the path.
-            dgData("icon", row).Value = New Bitmap(Icon.ExtractAssociatedIcon(attachment).ToBitmap, New Size(32, 32))
+            Using ico As System.Drawing.Icon = Icon.ExtractAssociatedIcon(attachment), bmp As Bitmap = ico.ToBitmap
+                dgData("icon", row).Value = New Bitmap(bmp, New Size(32, 32))
+            End Using
             ' Only the file name is shown; GetSelectedEntry maps it back to the full path.
             dgData("dataSource", row).Value = IO.Path.GetFileName(attachment)
         Next
