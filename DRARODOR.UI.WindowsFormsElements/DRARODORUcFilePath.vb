@@ -134,8 +134,11 @@ Public Class DRARODORUcFilePath
         If Not String.IsNullOrWhiteSpace(m_tbFilePath.Text) Then
             ' The current text wins over the default path. For example, "C:\data\in.csv" opens in
             ' "C:\data". A bare file name gives an empty directory, and text with invalid path
-            ' characters makes GetDirectoryName throw ArgumentException.
-            fSearchFile.InitialDirectory = IO.Path.GetDirectoryName(m_tbFilePath.Text)
+            ' characters leaves the starting folder unset.
+            Try
+                fSearchFile.InitialDirectory = IO.Path.GetDirectoryName(m_tbFilePath.Text)
+            Catch ex As ArgumentException
+            End Try
         ElseIf Not String.IsNullOrWhiteSpace(m_defaultPath) Then
             fSearchFile.InitialDirectory = m_defaultPath
         End If
@@ -156,10 +159,16 @@ Public Class DRARODORUcFilePath
         fSearchFile.CheckPathExists = False
         fSearchFile.DefaultExt = m_defaultExtension
         ' The current name is prefilled, e.g. "C:\data\out.csv" gives "out.csv".
-        fSearchFile.FileName = IO.Path.GetFileName(m_tbFilePath.Text)
+        Try
+            fSearchFile.FileName = IO.Path.GetFileName(m_tbFilePath.Text)
+        Catch ex As ArgumentException
+        End Try
         fSearchFile.Filter = m_filter
         If Not String.IsNullOrWhiteSpace(m_tbFilePath.Text) Then
-            fSearchFile.InitialDirectory = IO.Path.GetDirectoryName(m_tbFilePath.Text)
+            Try
+                fSearchFile.InitialDirectory = IO.Path.GetDirectoryName(m_tbFilePath.Text)
+            Catch ex As ArgumentException
+            End Try
         ElseIf Not String.IsNullOrWhiteSpace(m_defaultPath) Then
             fSearchFile.InitialDirectory = m_defaultPath
         End If
