@@ -126,6 +126,11 @@ Public Class DRARODORUcProgress
 
     End Sub
 
+    Private Sub DRARODORUcProgress_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        m_tmStep.Enabled = False
+        m_tmStep.Dispose()
+    End Sub
+
     Private Sub m_tmStep_Tick(sender As Object, e As EventArgs) Handles m_tmStep.Tick
         RefreshData()
     End Sub
