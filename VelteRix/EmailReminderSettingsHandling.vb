@@ -111,9 +111,10 @@ Public Class EmailReminderSettingsHandling
                         ' The root name must match the one used when writing, or deserialization
                         ' fails.
                         Dim serializerReader As New XmlSerializer(GetType(EmailReminderSettings), New XmlRootAttribute("EmailReminderSettings"))
-                        Dim fileStreamReader As New FileStream(fullPathEmailReminder, FileMode.Open)
-                        Dim deseriaizedReminder As EmailReminderSettings = CType(serializerReader.Deserialize(fileStreamReader), EmailReminderSettings)
-                        fileStreamReader.Close()
+                        Dim deseriaizedReminder As EmailReminderSettings = Nothing
+                        Using fileStreamReader As New FileStream(fullPathEmailReminder, FileMode.Open)
+                            deseriaizedReminder = CType(serializerReader.Deserialize(fileStreamReader), EmailReminderSettings)
+                        End Using
                         data.Add(New EmailReminder(fullPathEmailReminder, deseriaizedReminder, GetInitialsFromEmail(deseriaizedReminder.SenderEmailAddress), GetColorIdFromEmail(deseriaizedReminder.SenderEmailAddress)))
                         m_logger.LogInfo("EmailReminderSettingsHandling.ReadAllEmailReminders: Daten angehängt", 55108)
                     End If
@@ -267,9 +268,15 @@ Public Class EmailReminderSettingsHandling
                         Directory.CreateDirectory(System.IO.Path.Combine(vzMailData, vzMlusers))
 
                         Dim serializerReader As New XmlSerializer(GetType(EmailReminderSettings), New XmlRootAttribute("EmailReminderSettings"))
-                        Dim fileStreamReader As New FileStream(System.IO.Path.Combine(vzMailData, fzNewFile), FileMode.Open)
-                        Dim newSettings As EmailReminderSettings = CType(serializerReader.Deserialize(fileStreamReader), EmailReminderSettings)
-                        fileStreamReader.Close()
+                        Dim newSettings As EmailReminderSettings = Nothing
+                        Try
+                            Using fileStreamReader As New FileStream(System.IO.Path.Combine(vzMailData, fzNewFile), FileMode.Open)
+                                newSettings = CType(serializerReader.Deserialize(fileStreamReader), EmailReminderSettings)
+                            End Using
+                        Catch
+                            File.Delete(System.IO.Path.Combine(vzMailData, fzNewFile))
+                            Throw
+                        End Try
 
                         ' The attached settings were only written out so they could be
                         ' deserialized. They are deleted here and rewritten below with the reset
@@ -284,6 +291,7 @@ Public Class EmailReminderSettingsHandling
                         newSettings.FirstReminderDate.ReminderDate = newSettings.NextReminderDate.ReminderDate
                         newSettings.ReminderRepeatSettings = Nothing
                         newSettings.DirectoryName = vzMlusers
+                        newSettings.FilePathEmailMsg = Nothing
 
                         ' Anhänge ergänzen.
                         i = 1
