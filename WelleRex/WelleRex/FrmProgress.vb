@@ -123,9 +123,7 @@ Public Class FrmProgress
     End Sub
 
     Public Sub ReInit(subAction As String, valueMax As Integer, countValue As Integer, countMask As String, speedMask As String, showType As ProgressBarShowTypes)
-        ' The label still receives the previous sub-action here; the new text is written by the
-        ' next timer tick.
-        m_lblSubHeader.Text = m_subAction
+        m_lblSubHeader.Text = subAction
         m_lblCount.Text = ""
         m_lblSpeed.Text = ""
 
