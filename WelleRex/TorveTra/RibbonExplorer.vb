@@ -236,11 +236,11 @@ Public Class RibbonExplorer
 
     Private Sub CmdNewEmail_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles CmdNewEmail.Click
         Dim objOutlook As Microsoft.Office.Interop.Outlook.NameSpace = Globals.ThisAddIn.Application.GetNamespace("MAPI")
-        Dim objFolder As Microsoft.Office.Interop.Outlook.MAPIFolder = objOutlook.GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderSentMail)
+        Dim objFolder As Microsoft.Office.Interop.Outlook.MAPIFolder = objOutlook.GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderDrafts)
         Dim objMailItem As Microsoft.Office.Interop.Outlook.MailItem
 
         DRARODOR.WriteLog("RibbonExplorer.CmdNewEmail_Click", 101)
-        ' The mail is created through the Sent Items folder's item collection and only displayed.
+        ' The mail is created through the Drafts folder's item collection and only displayed.
         ' Nothing here saves or sends it.
         objMailItem = objFolder.Items.Add(Microsoft.Office.Interop.Outlook.OlItemType.olMailItem)
         objMailItem.Display()
