@@ -880,8 +880,9 @@ PropLoop:               While (True)
     ''' </summary>
     Private Function ReadBoilerPlateFilePathFromXml(ByVal BoilerPlateSrcFilePath As String) As String
         Dim ErgStr As String = ""
+        Dim reader As XmlTextReader = Nothing
         Try
-            Dim reader As XmlTextReader = New _
+            reader = New _
             XmlTextReader(BoilerPlateSrcFilePath)
             reader.XmlResolver = Nothing
             While (reader.Read())
@@ -903,6 +904,7 @@ PropLoop:               While (True)
         Catch ex As Exception
             ' Fehler
             DRARODOR.WriteLog("RibbonEdit.ReadBoilerPlateFilePathFromXml Fehler: " & ex.Message, 360)
+            If reader IsNot Nothing Then reader.Close()
         End Try
         Return ErgStr
     End Function
@@ -1057,9 +1059,10 @@ PropLoop:               While (True)
         Dim ErgList As New List(Of TextBlockData)
         Dim CurrentElement As String = ""
         Dim TextBlockData As TextBlockData = Nothing
+        Dim reader As XmlTextReader = Nothing
         Try
             If IO.File.Exists(BoilerPlatesSrcFilePath) Then
-                Dim reader As XmlTextReader = New XmlTextReader(BoilerPlatesSrcFilePath)
+                reader = New XmlTextReader(BoilerPlatesSrcFilePath)
                 reader.XmlResolver = Nothing
                 While (reader.Read())
                     ' Node type
@@ -1118,6 +1121,7 @@ PropLoop:               While (True)
             End If
         Catch ex As Exception
             ' Fehler
+            If reader IsNot Nothing Then reader.Close()
             MsgBox("RibbonEdit.ReadTextBlocksFromXml Fehler: " & ex.Message)
         End Try
         Return ErgList
@@ -1330,8 +1334,9 @@ PropLoop:               While (True)
         Dim ErgList As New List(Of String)
         Dim CurrentElement As String
         CurrentElement = ""
+        Dim reader As XmlTextReader = Nothing
         Try
-            Dim reader As XmlTextReader = New _
+            reader = New _
             XmlTextReader(SalutationFilePath)
             reader.XmlResolver = Nothing
             While (reader.Read())
@@ -1350,6 +1355,7 @@ PropLoop:               While (True)
         Catch ex As Exception
             ' Fehler
             DRARODOR.WriteLog("RibbonEdit.ReadSalutationFromXml Fehler: " & ex.Message, 370)
+            If reader IsNot Nothing Then reader.Close()
         End Try
         Return ErgList
     End Function
