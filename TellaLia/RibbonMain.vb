@@ -215,9 +215,10 @@ Public Class RibbonMain
     ''' </summary>
     Private Function ReadBoilerPlateFilePathFromXml(ByVal BoilerPlateSrcFilePath As String) As String
         Dim reply As String = ""
+        Dim tReader As XmlTextReader = Nothing
 
         Try
-            Dim tReader As XmlTextReader = New XmlTextReader(BoilerPlateSrcFilePath)
+            tReader = New XmlTextReader(BoilerPlateSrcFilePath)
             ' No external DTDs or entities are resolved while reading.
             tReader.XmlResolver = Nothing
 
@@ -241,7 +242,7 @@ Public Class RibbonMain
             tReader.Close()
 
         Catch ex As Exception
-
+            If tReader IsNot Nothing Then tReader.Close()
         End Try
 
         Return reply
@@ -404,10 +405,11 @@ Public Class RibbonMain
         Dim reply As List(Of TextBlockData)
         Dim NodeName As String = ""
         Dim TextBlockListInt As New List(Of TextBlockData)
+        Dim tReader As XmlTextReader = Nothing
 
         Try
             If System.IO.File.Exists(BoilerPlatesSrcFilePath) Then
-                Dim tReader As XmlTextReader = New XmlTextReader(BoilerPlatesSrcFilePath)
+                tReader = New XmlTextReader(BoilerPlatesSrcFilePath)
                 tReader.XmlResolver = Nothing
                 Dim tb As TextBlockData = Nothing
 
@@ -477,6 +479,7 @@ Public Class RibbonMain
             End If
 
         Catch ex As Exception
+            If tReader IsNot Nothing Then tReader.Close()
             MsgBox("RibbonMain.ReadTextBlocksFromXml Fehler: " & ex.Message)
         End Try
 
