@@ -140,6 +140,25 @@ Public Class EmailReminderJobTests
         Assert.Single(FolderMails(Outlook.OlDefaultFolders.olFolderInbox))
     End Sub
 
+    ''' <summary>
+    ''' Zurückstellen einer Reminder-Mail ohne die angehängte Mail: Löschen der Kopie lässt die
+    ''' Mail-Datei des Originals stehen.
+    ''' </summary>
+    <Fact>
+    Public Sub SetBack_WithoutMailAttachment_DeletingTheCopyKeepsTheOriginalMail()
+        Dim weekly As New VelteRix.EmailReminderRepeatSettings(Date.Today.AddYears(1), New VelteRix.EmailReminderRepeatSettingsWeekly With {.RepeatWeeks = 1, .Monday = 1, .Thursday = 1})
+        AddReminder("Wiedervorlage", "ich@firma.de", "ich@firma.de", Date.Now.AddMinutes(-1), weekly)
+        Call New EmailReminderHandler().HandleEmailReminderAndCheckForShow(New List(Of String) From {"ich@firma.de"})
+        Dim original = Reminders().Single
+        Dim received = FolderMails(Outlook.OlDefaultFolders.olFolderInbox).Single
+        received.Attachments.Remove(received.Attachments.Cast(Of Outlook.Attachment).ToList.FindIndex(Function(a) a.FileName = "Email_001.msg") + 1)
+
+        Call New COAUserElements().MICEmailReminderSetBack_OnClick(New HostRibbonControl("MICEmailReminderSetBack1Day", Selected(received), Nothing))
+        Dim copy = Reminders().Single(Function(r) r.FilePath <> original.FilePath)
+        Assert.True(m_handling.DeleteEmailReminder(copy).Success)
+        Assert.True(File.Exists(original.Settings.FilePathEmailMsg))
+    End Sub
+
     <Fact>
     Public Sub CreateFromMail_SettingsFormThenFilesAndLastRecipient()
         Dim mail = NewMail("Angebot 4711")

@@ -367,6 +367,16 @@ Public Class ExplorerJobTests
     End Sub
 
     ''' <summary>
+    ''' Eine Zeile, die mit einer Zahl über 9 beginnt, ist keine Menge und sperrt die Mengenzeile
+    ''' danach nicht.
+    ''' </summary>
+    <Fact>
+    Public Sub OrderDataExtractor_LeadingNumberAbove9_IsNoQuantity()
+        Dim items = New COAOrderDataExtractor().ExtractOrderItems("25 Jahre Muster GmbH" & vbLf & "3 Stück" & vbLf & "Art.-Nr. AB-100")
+        Assert.Equal(3.0, items.Single().Quantity)
+    End Sub
+
+    ''' <summary>
     ''' Der Auftragsknopf der Selvora-Variante zeigt sich nur für die Benutzer-Id FSELVORA (die der
     ''' Messenger aus Stammdaten.xml meldet), gleich welcher Schreibweise.
     ''' </summary>

@@ -39,6 +39,24 @@ Public Class StartTests
         Assert.DoesNotContain("Allowed", config.ToString())
     End Sub
 
+    ''' <summary>
+    ''' config.ini im Programmordner: eine Zeile ohne "=" wird übergangen, die übrigen gelten.
+    ''' </summary>
+    <Fact>
+    Public Sub ConfigIni_LineWithoutEquals_IsSkipped()
+        Dim ini = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "config.ini")
+        Dim logFile = DRARODORGlob.GetLogFilePath()
+        File.WriteAllLines(ini, {"Instance", "ShowName = ""DRARODOR Test"""})
+        Try
+            Dim data As New AddInData(DRARODORGlob)
+            Assert.Equal("DRARODOR", data.InstanceName)
+            Assert.Equal("DRARODOR Test", data.ShowName)
+        Finally
+            File.Delete(ini)
+            DRARODORGlob.SetLogFilePath(logFile)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Rights_EachOffHidesItsControls_OnShowsThem()
         Dim session = m_fixture.Session
