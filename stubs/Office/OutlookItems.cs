@@ -363,7 +363,7 @@ namespace Microsoft.Office.Interop.Outlook
             SenderEntry = new Recipient(Application, account.DisplayName, account.SmtpAddress, OlMailRecipientType.olOriginator);
             _sentOn = DateTime.Now;
             Submitted = true;
-                        var target = SaveSentMessageFolder;
+            var target = SaveSentMessageFolder;
             if (_folder == null) { _newFolder = target; Save(); }
             else { Save(); Move(target); }
             Application.Inspectors.Find(this)?.Close(OlInspectorClose.olDiscard);
