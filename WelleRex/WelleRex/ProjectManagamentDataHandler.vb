@@ -503,20 +503,15 @@ Public Class ProjectManagamentDataHandler
                 ' name and the Outlook message content type.
                 My.Computer.Clipboard.SetText(textFileData)
                 DRARODORGlob.WriteLog("COAUserElements.EMailToProjectManagementByClipboard E-Mail in Zwischenablage", 1125)
-            Catch
+            Finally
+                ' The encoder is disposed and the stream closed before the delete, because Windows
+                ' refuses to delete a file that still has an open handle.
                 If textFile IsNot Nothing Then textFile.Dispose()
                 emailFileStream.Close()
+                DRARODORGlob.WriteLog("COAUserElements.EMailToProjectManagementByClipboard E-Mail file stream geschlossen", 1125)
                 IO.File.Delete(saveFilePath)
-                Throw
+                DRARODORGlob.WriteLog("COAUserElements.EMailToProjectManagementByClipboard E-Mail E-Mail Datei gelöscht", 1125)
             End Try
-
-            ' The encoder is disposed and the stream closed before the delete, because Windows
-            ' refuses to delete a file that still has an open handle.
-            textFile.Dispose()
-            emailFileStream.Close()
-            DRARODORGlob.WriteLog("COAUserElements.EMailToProjectManagementByClipboard E-Mail file stream geschlossen", 1125)
-            IO.File.Delete(saveFilePath)
-            DRARODORGlob.WriteLog("COAUserElements.EMailToProjectManagementByClipboard E-Mail E-Mail Datei gelöscht", 1125)
 
             MsgBox(DRARODORGlob.GetResourceString("ui.connectToProjectManagement.isInClipboard"), MsgBoxStyle.Information, "WelleRex")
 
