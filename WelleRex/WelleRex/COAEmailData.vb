@@ -206,14 +206,10 @@ Public Class COAEmailData
     ''' </summary>
     Private Function ExtractTextFromPDF(filePath As String) As String
         Dim result As String = ""
-        Try
-            Using pdfProcessor As New DevExpress.Pdf.PdfDocumentProcessor()
-                pdfProcessor.LoadDocument(filePath)
-                result = pdfProcessor.Text
-            End Using
-        Catch
-            Throw
-        End Try
+        Using pdfProcessor As New DevExpress.Pdf.PdfDocumentProcessor()
+            pdfProcessor.LoadDocument(filePath)
+            result = pdfProcessor.Text
+        End Using
 
         Return result
     End Function
