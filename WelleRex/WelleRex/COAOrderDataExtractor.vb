@@ -24,8 +24,9 @@ Public Class COAOrderDataExtractor
                 Try
                     Dim groups As GroupCollection = quantityMatches(0).Groups
                     If line.StartsWith(groups("quantity").Value) Then
-                        If Val(groups("quantity").Value) >= 0 And Val(groups("quantity").Value) <= 9 Then
-                            currentQuantity = Val(groups("quantity").Value)
+                        Dim leadingQuantity As Double = Val(groups("quantity").Value)
+                        If leadingQuantity >= 0 And leadingQuantity <= 9 Then
+                            currentQuantity = leadingQuantity
                         End If 'data inconsistency handling
                     End If
                 Catch ex As Exception
