@@ -354,7 +354,7 @@ Public Class COALanguageResource
     ''' texts fall back.
     ''' </summary>
     Public Function ReadLanguageStrings(ByVal DomElement As XmlElement) As Long
-        Dim DomELanguage As XmlElement
+        Dim DomELanguage As XmlNode
         Dim NumberOfFallBacks As Long = 0
 
         DomELanguage = DomElement.FirstChild

@@ -75,4 +75,17 @@ Public Class RuleTests
             IO.File.Move(exe & ".bak", exe)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Sprachressource_WieVonAddToXmlGeschrieben_WirdGelesen()
+        ' Vor jedem Sprachelement steht ein Einrückungstext, das erste Kind ist also kein Element.
+        Dim doc As New Xml.XmlDocument
+        Dim root As Xml.XmlElement = doc.AppendChild(doc.CreateElement("language_resources"))
+        Dim written As New COALanguageResource("ui.test", "Textbausteine")
+        written.SetLanguageString("en", "Text blocks")
+        written.AddToXml(doc, root, 2)
+        Dim read As New COALanguageResource("ui.test", "")
+        Assert.Equal(0, read.ReadLanguageStrings(root.Item("language_resource")))
+        Assert.Equal("Text blocks", read.GetLanguageString("en"))
+    End Sub
 End Class
