@@ -9,8 +9,8 @@ Public Class COAMailJobHandler
     ''' </summary>
     Private frequentRoutineInterval As Double = 5 * 60 * 1000
     ''' <summary>
-    ''' Base event id. Each method adds its own offset: +10..13 timer, +20..26 frequent routine,
-    ''' +30..33 result handling.
+    ''' Base event id. Each method adds its own offset: +1 start, +10..14 timer, +20..26 frequent
+    ''' routine, +30..33 result handling.
     ''' </summary>
     Private mjEventId As Integer = 202000
     Private WithEvents mailJobTimer As Timers.Timer
@@ -26,8 +26,12 @@ Public Class COAMailJobHandler
 
     Private Sub initializeMailJobs()
         ' The startup run finishes before the timer exists, so the first frequent run can never
-        ' overlap it.
-        Call startupRoutine()
+        ' overlap it. An error of the startup run is logged, and the timer is still set up.
+        Try
+            Call startupRoutine()
+        Catch ex As Exception
+            DRARODORGlob.WriteLog("COAMailJobHandler.initializeMailJobs: Fehler: " & ex.Message, mjEventId + 1)
+        End Try
 
         mailJobTimer = New Timers.Timer
         If System.Diagnostics.Debugger.IsAttached Then
@@ -109,7 +113,13 @@ Public Class COAMailJobHandler
         If Not frequentRoutineIsRunning Then
             DRARODORGlobalsHelper.DRARODORGlob.WriteLog("COAMailJobHandler.mailJobTimer_Elapsed: nicht aktiv", mjEventId + 11)
             frequentRoutineIsRunning = True
-            frequentRoutine()
+            ' An error of the run ends only this run; the flag is cleared and the timer switched
+            ' back on below, so the next run still comes.
+            Try
+                frequentRoutine()
+            Catch ex As Exception
+                DRARODORGlobalsHelper.DRARODORGlob.WriteLog("COAMailJobHandler.mailJobTimer_Elapsed: Fehler: " & ex.Message, mjEventId + 14)
+            End Try
             DRARODORGlobalsHelper.DRARODORGlob.WriteLog("COAMailJobHandler.mailJobTimer_Elapsed: Routine beendet", mjEventId + 12)
             frequentRoutineIsRunning = False
         End If
