@@ -183,10 +183,10 @@ Namespace WelleRex
                 Return m_entryDate.ToString("dd.MM.yyyy HH:mm:ss")
             End Get
             Set(value As String)
-                ' DateTime.TryParse uses the current culture. The written form is day first with
-                ' dots and a 24-hour clock, so it reads back only where the culture accepts that
-                ' order. On failure the field becomes DateTime.MinValue, not the default Now.
-                DateTime.TryParse(value, m_entryDate)
+                ' Read in the German form it is written in, day first with dots and a 24-hour
+                ' clock, whatever the machine's culture. On failure the field becomes
+                ' DateTime.MinValue, not the default Now.
+                DateTime.TryParse(value, Globalization.CultureInfo.GetCultureInfo("de-DE"), Globalization.DateTimeStyles.None, m_entryDate)
             End Set
         End Property
 
