@@ -24,6 +24,15 @@ Public Class MailJobTests
         Return ArchiveJobTests.MailsIn(m_fixture, "Sent Items").FirstOrDefault(Function(m) m.Subject = subject)
     End Function
 
+    Private Shared Function MailJobTimer() As Timers.Timer
+        Dim timer As Timers.Timer = Nothing
+        Assert.True(ArchiveJobTests.WaitFor(Function()
+                                                timer = GetType(COAMailJobHandler).GetField("_mailJobTimer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MailJobHelper.MailJobHandler)
+                                                Return timer IsNot Nothing
+                                            End Function, 30))
+        Return timer
+    End Function
+
     <Fact>
     Public Sub MailJobHandler_SendsStatusAndPlainJob_ThenShowsReminderOverview()
         Dim jobs = Path.Combine(m_fixture.DrarodorFolder, "StandInData", "MailJobs")
@@ -39,11 +48,7 @@ Public Class MailJobTests
         DRARODORGlob.EmailReminderSettings.EmailReminderOverviewAutoShow = True
         DRARODORGlob.EmailReminderSettings.EmailReminderOverviewNextShowDateTime = Date.Now.AddMinutes(-1)
         ' Der Timer des beim Start angelegten Handlers (5 Minuten) läuft für den Test gleich ab.
-        Dim timer As Timers.Timer = Nothing
-        Assert.True(ArchiveJobTests.WaitFor(Function()
-                                                timer = GetType(COAMailJobHandler).GetField("_mailJobTimer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MailJobHelper.MailJobHandler)
-                                                Return timer IsNot Nothing
-                                            End Function, 30))
+        Dim timer = MailJobTimer()
         timer.Interval = 200
         Try
             Assert.True(ArchiveJobTests.WaitFor(Function() SentMail("Ihr Auftrag A-2026-1001") IsNot Nothing AndAlso
@@ -74,6 +79,42 @@ Public Class MailJobTests
             For Each reminder In handling.ReadAllEmailReminders().Item3.Where(Function(r) r.Settings.EmailSubject = reminderMail.Subject).ToList
                 handling.DeleteEmailReminder(reminder)
             Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MailJobHandler_SendFails_NextRunStillComes()
+        Dim jobs = Path.Combine(m_fixture.DrarodorFolder, "StandInData", "MailJobs")
+        Dim job = File.ReadAllText(Path.Combine(jobs, "Beispiele", "Nachricht.xml")).Replace("Lauf=""startup""", "Lauf=""frequent""")
+        File.WriteAllText(Path.Combine(jobs, "Abgelehnt.xml"), job.Replace("t.berger@muster-maschinenbau.test", "lager@abgelehnt.example").Replace("Ihr Auftrag A-2026-1001", "Abgelehnter Auftrag"))
+        ' Der Versand lehnt den Empfänger ab, wie Outlook einen nicht erkannten Namen.
+        Dim refuse As Outlook.ApplicationEvents_11_ItemSendEventHandler =
+            Sub(item As Object, ByRef cancel As Boolean)
+                If CType(item, Outlook.MailItem).To.Contains("abgelehnt") Then Throw New Runtime.InteropServices.COMException("Empfänger nicht erkannt")
+            End Sub
+        AddHandler m_fixture.Session.Application.ItemSend, refuse
+        Dim timer = MailJobTimer()
+        timer.Interval = 200
+        Try
+            Assert.True(ArchiveJobTests.WaitFor(Function() Not File.Exists(Path.Combine(jobs, "Abgelehnt.xml")), 30))
+            File.WriteAllText(Path.Combine(jobs, "Danach.xml"), job.Replace("Ihr Auftrag A-2026-1001", "Auftrag nach dem Fehler"))
+            Assert.True(ArchiveJobTests.WaitFor(Function() SentMail("Auftrag nach dem Fehler") IsNot Nothing, 30))
+        Finally
+            RemoveHandler m_fixture.Session.Application.ItemSend, refuse
+            timer.Interval = 5 * 60 * 1000
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StatusMailData_EntryDateInGermanForm_ReadOnAnyCulture()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Try
+            Dim data = CType(New Xml.Serialization.XmlSerializer(GetType(MailJobStatusMailContentData)).Deserialize(
+                New StringReader("<MailJobOrderData><EntryDate>13.12.2026 09:30:00</EntryDate></MailJobOrderData>")), MailJobStatusMailContentData)
+            Assert.Equal(New Date(2026, 12, 13, 9, 30, 0), data.EntryDate)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
 
