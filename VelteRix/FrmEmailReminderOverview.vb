@@ -1349,9 +1349,11 @@ Public Class FrmEmailReminderOverview
 
         ' The main file always comes first, followed by the additional files in stored order.
         m_lbPreview.Items.Add(item.Settings.MainFileData)
-        For Each emailReminderFileData In item.Settings.AdditionalFiles
-            m_lbPreview.Items.Add(emailReminderFileData)
-        Next
+        If item.Settings.AdditionalFiles IsNot Nothing Then
+            For Each emailReminderFileData In item.Settings.AdditionalFiles
+                m_lbPreview.Items.Add(emailReminderFileData)
+            Next
+        End If
     End Sub
 
     Private Sub ShowReminderPreview(item As EmailReminderFileData)
@@ -1552,8 +1554,12 @@ Public Class FrmEmailReminderOverview
         m_dataHandlingResult = result.Item1
         m_dataHandlingErrorText = result.Item2
         ' The whole list is replaced with the result read. Filters and the overview are rebuilt
-        ' from it in EndReadEmailReminderData on the UI thread.
+        ' from it in EndReadEmailReminderData on the UI thread. No list read counts as an empty
+        ' one, as in the constructor.
         m_reminders = result.Item3
+        If m_reminders Is Nothing Then
+            m_reminders = New List(Of EmailReminder)
+        End If
     End Sub
     Private Sub EndReadEmailReminderData()
         ' Success with no reminders shows a hint, and failure shows the returned error text. In
