@@ -171,10 +171,14 @@ PropLoop:           While (True)
                 End Try
 
                 ' Each supplier gets its own copy of the open mail, with one recipient and
-                ' $Anrede$ replaced by that supplier's salutation. The open mail itself is never
+                ' $Anrede$ replaced by that supplier's salutation. The recipients of the open mail
+                ' are removed from each copy, as for the newsletter. The open mail itself is never
                 ' sent. An exception here ends the loop, and copies already sent stay sent.
                 For Each Recipient In SupplierRecipients
                     Outitem = MailItem.Copy
+                    While Outitem.Recipients.Count <> 0
+                        Outitem.Recipients.Remove(1)
+                    End While
                     Outitem.Recipients.Add(Recipient.Email)
                     HTMLBody = Outitem.HTMLBody
                     HTMLBody = HTMLBody.Replace("$Anrede$", Recipient.Salutation)
@@ -336,6 +340,9 @@ PropLoop:           While (True)
                 Dim IndColumnNo As Int32
 
 
+                ' A list that cannot be opened or read still closes Excel and hides the progress
+                ' bar in the Finally below; the error goes on to the caller.
+                Try
                 Workbooks = ExcelApp.Workbooks
                 workbook = Workbooks.Open(m_CustNewletterReciversFilePath)
                 worksheets = workbook.Worksheets
@@ -525,20 +532,22 @@ PropLoop:           While (True)
                     AbortExec = True
                 End If
 
+                Finally
                 ' The list is closed without saving, so the user's file is never changed. All
                 ' remaining interop references are released after Quit, so the Excel process can
                 ' end.
-                workbook.Close(SaveChanges:=False)
+                If workbook IsNot Nothing Then workbook.Close(SaveChanges:=False)
                 ExcelApp.Quit()
                 ' Release object references.
-                If System.Runtime.InteropServices.Marshal.IsComObject(Rows) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Rows)
-                If System.Runtime.InteropServices.Marshal.IsComObject(usedRng) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(usedRng)
-                If System.Runtime.InteropServices.Marshal.IsComObject(worksheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(worksheet)
-                If System.Runtime.InteropServices.Marshal.IsComObject(worksheets) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(worksheets)
-                If System.Runtime.InteropServices.Marshal.IsComObject(workbook) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(workbook)
-                If System.Runtime.InteropServices.Marshal.IsComObject(Workbooks) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Workbooks)
+                If Rows IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(Rows) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Rows)
+                If usedRng IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(usedRng) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(usedRng)
+                If worksheet IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(worksheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(worksheet)
+                If worksheets IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(worksheets) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(worksheets)
+                If workbook IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(workbook) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(workbook)
+                If Workbooks IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(Workbooks) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Workbooks)
                 If System.Runtime.InteropServices.Marshal.IsComObject(ExcelApp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelApp)
                 Me.HideProgressBar()
+                End Try
             Else
                 DRARODOR.WriteLog("RibbonEdit.CmdSendNewsletter_Click, Datei nicht gefunden.", 306)
                 MsgBox(DRARODOR.GetResourceString("ui.message.newsletter.no.file"))

@@ -72,15 +72,24 @@ Namespace WelleRex
 
               Dim excelApp As New Excel.Application
               Dim excelBooks As Excel.Workbooks = excelApp.Workbooks
-              Dim excelSheet As Excel.Workbook = excelBooks.Open(m_CustNewletterReciversFilePath)
-              Dim excelWorksheets As Excel.Sheets = excelSheet.Worksheets
-              Dim excelWorksheet As Excel.Worksheet = CType(excelWorksheets(1), Excel.Worksheet)
-              Dim excelRange As Excel.Range = excelWorksheet.UsedRange
-              Dim excelRows As Excel.Range = excelRange.Rows
+              Dim excelSheet As Excel.Workbook = Nothing
+              Dim excelWorksheets As Excel.Sheets = Nothing
+              Dim excelWorksheet As Excel.Worksheet = Nothing
+              Dim excelRange As Excel.Range = Nothing
+              Dim excelRows As Excel.Range = Nothing
               Dim excelColumns As Excel.Range
               Dim ColHeader As String
               Dim colIndexStr As String
               Dim cellRange As Excel.Range
+
+              ' A workbook that cannot be opened or read still closes Excel and hides the
+              ' progress bar in the Finally below; the error goes on to the caller.
+              Try
+              excelSheet = excelBooks.Open(m_CustNewletterReciversFilePath)
+              excelWorksheets = excelSheet.Worksheets
+              excelWorksheet = CType(excelWorksheets(1), Excel.Worksheet)
+              excelRange = excelWorksheet.UsedRange
+              excelRows = excelRange.Rows
 
               ' The layout with headers in row 8 and data from row 9 is tried first. More than 8
               ' used rows are needed for at least one data row.
@@ -270,19 +279,21 @@ Namespace WelleRex
                 MsgBox(DRARODORGlob.GetResourceString("ui.message.newsletter.invalid.fileFormat"))
                 CancelUserProceed = True
               End If
+              Finally
               ' The workbook is closed without saving and Excel quits before the COM references
               ' are released, in reverse order of acquisition, so the Excel process can end.
-              excelSheet.Close(False)
+              If excelSheet IsNot Nothing Then excelSheet.Close(False)
               excelApp.Quit()
-              If Runtime.InteropServices.Marshal.IsComObject(excelRows) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelRows)
-              If Runtime.InteropServices.Marshal.IsComObject(excelRange) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelRange)
-              If Runtime.InteropServices.Marshal.IsComObject(excelWorksheet) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelWorksheet)
-              If Runtime.InteropServices.Marshal.IsComObject(excelWorksheets) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelWorksheets)
-              If Runtime.InteropServices.Marshal.IsComObject(excelSheet) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelSheet)
+              If excelRows IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(excelRows) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelRows)
+              If excelRange IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(excelRange) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelRange)
+              If excelWorksheet IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(excelWorksheet) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelWorksheet)
+              If excelWorksheets IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(excelWorksheets) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelWorksheets)
+              If excelSheet IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(excelSheet) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelSheet)
               If Runtime.InteropServices.Marshal.IsComObject(excelBooks) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelBooks)
               If Runtime.InteropServices.Marshal.IsComObject(excelApp) Then Runtime.InteropServices.Marshal.ReleaseComObject(excelApp)
 
               HideProgressBar()
+              End Try
 
             Else
               DRARODORGlob.WriteLog("RibbonEdit.CmdSendNewsletter_Click, Datei nicht gefunden.", 306)

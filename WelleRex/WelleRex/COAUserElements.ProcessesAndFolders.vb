@@ -423,8 +423,12 @@ Namespace WelleRex
                             For Each recipient As COARecipientData In m_SupplierRecipients
 
                                 ' copy the base message for the recipients
-                                ' add recipient and send mail
+                                ' add recipient and send mail; the recipients of the base message
+                                ' are removed first, as for the newsletter
                                 Dim recipientMailItem As MailItem = CType(activeMailItem.Copy(), MailItem)
+                                While recipientMailItem.Recipients.Count <> 0
+                                    recipientMailItem.Recipients.Remove(1)
+                                End While
                                 recipientMailItem.Recipients.Add(recipient.Email)
 
 

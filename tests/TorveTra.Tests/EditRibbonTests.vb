@@ -42,7 +42,8 @@ Public Class EditRibbonTests
 
     <Fact>
     Public Sub Inquiry_SendsOneCopyPerSupplierWithItsSalutation()
-        Dim insp = NewMail("Anfrage Flanschlager", "<html><body><p>bitte um Ihr Angebot.</p></body></html>")
+        ' Eine Adresse im An-Feld der offenen Mail bekommt keine der Kopien.
+        Dim insp = NewMail("Anfrage Flanschlager", "<html><body><p>bitte um Ihr Angebot.</p></body></html>", "einkauf@firma.example")
         Dim recipientsFile = Path.Combine(m_Fx.DrarodorPath, "Temp", "DRARODORAnfrageEmailRecipients.xml")
         WithChoice("Jens Petersen;Paul Weiss",
                    Sub()
@@ -60,6 +61,7 @@ Public Class EditRibbonTests
         Dim petersen = sent.Single(Function(m) m.Recipients(1).Address = "j.petersen@stahlhandel-nord.test")
         Assert.Contains("<p>Sehr geehrter Herr Petersen,<br><br>bitte um Ihr Angebot", petersen.HTMLBody)
         Assert.Contains("Sehr geehrter Herr Weiss", sent.Single(Function(m) m.Recipients(1).Address = "p.weiss@schrauben-weiss.test").HTMLBody)
+        Assert.All(sent, Sub(m) Assert.Equal(1, m.Recipients.Count))
         Assert.True(insp.IsClosed)
     End Sub
 
@@ -83,6 +85,19 @@ Public Class EditRibbonTests
         Assert.Equal(2, sent.Count)
         Dim funke = sent.Single(Function(m) m.Recipients.Count = 1 AndAlso m.Recipients(1).Address = "funke@postfach-mail.test")
         Assert.Contains("<p>Sehr geehrte Frau Funke,<br><br>Neues für Elektro Funke e.K..</p>", funke.HTMLBody)
+    End Sub
+
+    <Fact>
+    Public Sub Newsletter_ListNotReadable_ExcelClosedAndProgressHidden()
+        Dim list = Path.Combine(m_Fx.Root, "Newsletter.xlsx")
+        File.WriteAllBytes(list, {&H50, &H4B, 3, 4})
+        Dim insp = NewMail("Neuheiten", "<html><body><p>Neues.</p></body></html>")
+        Try
+            Assert.ThrowsAny(Of Exception)(Sub() m_Fx.Click("RibbonEdit", "CmdSendNewsletter", insp, TorveTraFixture.Press("CmdOk"), TorveTraFixture.ChooseFile(list)))
+            Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Visible AndAlso TypeOf f Is FrmProgress)
+        Finally
+            Close(insp)
+        End Try
     End Sub
 
     <Fact>

@@ -174,7 +174,8 @@ Partial Public Class WriteTabJobTests
         ' Archivierung beim Senden: nur die erste Mail fragt, die zweite übernimmt die Antworten.
         DRARODORGlob.AddInData.ArchivFromOutlook = True
         Environment.SetEnvironmentVariable("DRARODOR_STANDIN_CHOICE", "Jens Petersen;Farbenwerk Süd GmbH")
-        Dim insp = NewMail("Anfrage Flanschlager 55 mm", "<html><body><p>bitte senden Sie uns ein Angebot.</p></body></html>")
+        ' Eine Adresse im An-Feld der offenen Mail bekommt keine der Kopien.
+        Dim insp = NewMail("Anfrage Flanschlager 55 mm", "<html><body><p>bitte senden Sie uns ein Angebot.</p></body></html>", "einkauf@firma.example")
         Click("COIWriteButtonInquirySelectSupplier", insp)
         Assert.True(ArchiveJobTests.WaitFor(Function() NewLogLines().Any(Function(l) l.Contains("DRARODORAnfrageEmailRecipients.xml:"))))
 
@@ -199,6 +200,42 @@ Partial Public Class WriteTabJobTests
         ' m_ArchiveTimer archiviert die Dateien nach und legt beide Mails zurück nach "Gesendete Elemente".
         Assert.True(ArchiveJobTests.WaitFor(Function() SentMails("Anfrage Flanschlager 55 mm").Where(Function(m) CType(m.Parent, Outlook.MAPIFolder).Name = "Sent Items").Count = 2))
         Assert.Equal(2, NewLogLines().Where(Function(l) l.Contains("""Anfrage Flanschlager 55 mm"": Lieferant") AndAlso l.Contains(" archiviert")).Count)
+    End Sub
+
+    <Fact>
+    Public Sub Inquiry_SendRefused_ErrorShown_MailStaysOpen()
+        Dim archiv = DRARODORGlob.AddInData.ArchivFromOutlook
+        DRARODORGlob.AddInData.ArchivFromOutlook = False
+        Environment.SetEnvironmentVariable("DRARODOR_STANDIN_CHOICE", "Jens Petersen;Farbenwerk Süd GmbH")
+        Dim insp = NewMail("Anfrage Lager 60 mm", "<html><body><p>bitte senden Sie uns ein Angebot.</p></body></html>")
+        Click("COIWriteButtonInquirySelectSupplier", insp)
+        Assert.True(ArchiveJobTests.WaitFor(Function() NewLogLines().Any(Function(l) l.Contains("DRARODORAnfrageEmailRecipients.xml:"))))
+        Dim refuse As Outlook.ApplicationEvents_11_ItemSendEventHandler =
+            Sub(item As Object, ByRef cancel As Boolean)
+                If Address(CType(item, Outlook.MailItem)).Contains("farbenwerk") Then Throw New COMException("Empfänger nicht erkannt")
+            End Sub
+        AddHandler m_session.Application.ItemSend, refuse
+        Dim dialogs = New Dialogs().Answer(Of FrmEmailRecipients)(Sub(f) f.CmdOk.PerformClick()).Message("OK")
+        Try
+            dialogs.Run(Sub() Click("COIWriteButtonInquirySend", insp))
+        Finally
+            RemoveHandler m_session.Application.ItemSend, refuse
+            DRARODORGlob.AddInData.ArchivFromOutlook = archiv
+        End Try
+
+        Assert.Equal({"Empfänger nicht erkannt"}, dialogs.Seen)
+        Assert.False(insp.IsClosed)
+        Assert.False(DRARODORGlob.ArchivHandlingData.MultiSendOn)
+    End Sub
+
+    <Fact>
+    Public Sub Newsletter_ListNotReadable_ExcelClosedAndProgressHidden()
+        Dim list = Path.Combine(m_fixture.Folder, "Newsletter.xlsx")
+        File.WriteAllBytes(list, {&H50, &H4B, 3, 4})
+        Dim insp = NewMail("Neuheiten", "<html><body><p>Neues.</p></body></html>")
+        Dim dialogs = New Dialogs().Answer(Of FrmNewsletterInfo)(Sub(f) f.CmdOk.PerformClick()).FileName(list)
+        Assert.Throws(Of COMException)(Sub() dialogs.Run(Sub() Click("COIWriteButtonSendNewsletter", insp)))
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Visible AndAlso f.GetType().Name = "FrmProgress")
     End Sub
 
     <Theory>
