@@ -121,6 +121,8 @@ Public Class RibbonMain
             End If
 
         Catch ex As Exception
+            ' An error while adding skips EndAdding, so screen updating is switched back on here.
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             MsgBox(ex.Message)
         End Try
     End Sub
@@ -154,6 +156,8 @@ Public Class RibbonMain
             End If
 
         Catch ex As Exception
+            ' An error while adding skips EndAdding, so screen updating is switched back on here.
+            Globals.ThisAddIn.Application.ScreenUpdating = True
             MsgBox(ex.Message)
         End Try
     End Sub
