@@ -88,7 +88,7 @@ Public Class EditRibbonTests
     End Sub
 
     <Fact>
-    Public Sub Newsletter_ListNotReadable_ExcelClosedAndProgressHidden()
+    Public Sub Newsletter_ListNotReadable_ProgressWindowClosed()
         Dim list = Path.Combine(m_Fx.Root, "Newsletter.xlsx")
         File.WriteAllBytes(list, {&H50, &H4B, 3, 4})
         Dim insp = NewMail("Neuheiten", "<html><body><p>Neues.</p></body></html>")
